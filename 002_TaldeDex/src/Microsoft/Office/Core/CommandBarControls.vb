@@ -1,0 +1,30 @@
+Imports System.Collections
+Imports System.Runtime.InteropServices
+
+Namespace Microsoft.Office.Core
+''' <summary>
+''' Inherits IEnumerable so the controls can be walked with For Each.
+''' </summary>
+<ComImport()> _
+<Guid("000C0306-0000-0000-C000-000000000046")> _
+<TypeIdentifier()> _
+Public Interface CommandBarControls
+    Inherits _IMsoDispObj
+    Inherits IEnumerable
+
+#Region "Methods"
+    ''' <summary>
+    ''' Every argument is optional; omitted ones are sent as missing so Office applies its defaults.
+    ''' </summary>
+    <DispId(1610809344)> _
+    Function Add(<InAttribute(), OptionalAttribute(), MarshalAs(UnmanagedType.Struct)> ByVal Type As [Object], <InAttribute(), OptionalAttribute(), MarshalAs(UnmanagedType.Struct)> ByVal Id As [Object], <InAttribute(), OptionalAttribute(), MarshalAs(UnmanagedType.Struct)> ByVal Parameter As [Object], <InAttribute(), OptionalAttribute(), MarshalAs(UnmanagedType.Struct)> ByVal Before As [Object], <InAttribute(), OptionalAttribute(), MarshalAs(UnmanagedType.Struct)> ByVal Temporary As [Object]) As <MarshalAs(UnmanagedType.Interface)> CommandBarControl
+#End Region
+
+    ''' <summary>
+    ''' Index is passed as a variant, so a number or a string reaches Office.
+    ''' </summary>
+    <DispId(0)> _
+    Default ReadOnly Property Item(<InAttribute(), MarshalAs(UnmanagedType.Struct)> ByVal Index As [Object]) As <MarshalAs(UnmanagedType.Interface)> CommandBarControl
+
+End Interface
+End Namespace

@@ -1,0 +1,58 @@
+using System;
+using System.Runtime.ExceptionServices;
+
+namespace PelveDex
+{
+    /// <summary>
+    /// Request for the account list; holds only the station text.
+    /// </summary>
+    unsafe public class AcctListRqstMsg : BaseMsg
+    {
+        CAcctListRqstMsg* m_pMsg;
+
+        private void Destroy()
+        {
+            UnmanagedDestroy();
+        }
+
+        unsafe public string m_strStation
+        {
+            get
+            {
+                return new string(Module1.getCStringBuffer(&(m_pMsg->m_szStation)));
+            }
+        }
+
+        /// <summary>
+        /// Lets exceptions from native cleanup reach the finally so base disposal still runs.
+        /// </summary>
+        [HandleProcessCorruptedStateExceptions]
+        protected override void Dispose(Boolean b)
+        {
+            if (b)
+            {
+                try
+                {
+                    // Native memory is freed before the base, and the finally runs base disposal
+                    // even if freeing throws.
+                    UnmanagedDestroy();
+                }
+                finally
+                {
+                    base.Dispose(b);
+                }
+            }
+            else
+            {
+                try
+                {
+                    UnmanagedDestroy();
+                }
+                finally
+                {
+                    base.Dispose(b);
+                }
+            }
+        }
+    }
+}

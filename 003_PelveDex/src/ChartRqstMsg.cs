@@ -1,0 +1,114 @@
+using System.Runtime.CompilerServices;
+using System.Runtime.ExceptionServices;
+using System.Runtime.InteropServices;
+
+namespace PelveDex
+{
+    public partial class ChartRqstMsg : BaseMsg
+    {
+        #region instance data
+
+        /// <summary>
+        /// Native request message; string fields are read-only copies, and numeric fields are
+        /// written straight into it.
+        /// </summary>
+        unsafe CChartRqstMsg* m_pMsg = null;
+        #endregion // instance data
+
+        private void ReleaseMessage()
+        {
+            FreeNativeMessage();
+        }
+
+        /// <summary>
+        /// Each read makes a new managed copy that stops at the first zero character.
+        /// </summary>
+        public unsafe string m_strSym
+        {
+            get { CSTRING tmp = m_pMsg->m_sSym; return new string((char*)tmp.m_strValue.data()); }
+         }
+        public unsafe string m_strEndTime
+        {
+            get { CSTRING tmp = m_pMsg->m_sEndTime; return new string((char*)tmp.m_strValue.data()); }
+        }
+        public unsafe string m_strStartTime
+        {
+            get { CSTRING tmp = m_pMsg->m_sStartTime; return new string((char*)tmp.m_strValue.data()); }
+        }
+        public unsafe string m_strId
+        {
+            get { CSTRING tmp = m_pMsg->m_sId; return new string((char*)tmp.m_strValue.data()); }
+        }
+        public unsafe sbyte m_chExch
+        {
+            get { return m_pMsg->m_chExch; }
+            set { m_pMsg->m_chExch = value; }
+        }
+        public unsafe sbyte m_chRqstType
+        {
+            get { return m_pMsg->m_chRqstType; }
+            set { m_pMsg->m_chRqstType = value; }
+        }
+        /// <summary>
+        /// Holds the requested fields as a flag word written unchanged to the native message.
+        /// </summary>
+        public unsafe int m_nRqstFields
+        {
+            get { return m_pMsg->m_nRqstFields; }
+            set { m_pMsg->m_nRqstFields = value; }
+        }
+        public unsafe int m_nDuration
+        {
+            get { return m_pMsg->m_nDuration; }
+            set { m_pMsg->m_nDuration = value; }
+        }
+        public unsafe int m_nGranularity
+        {
+            get { return m_pMsg->m_nGranularity; }
+            set { m_pMsg->m_nGranularity = value; }
+        }
+        public unsafe int m_nInterval
+        {
+            get { return m_pMsg->m_nInterval; }
+            set { m_pMsg->m_nInterval = value; }
+        }
+        /// <summary>
+        /// Record id written into the request; chart items carry their own record id.
+        /// </summary>
+        public unsafe int m_nRecordId
+        {
+            get { return m_pMsg->m_nRecordId; }
+            set { m_pMsg->m_nRecordId = value; }
+        }
+        public unsafe int m_nMinItems
+        {
+            get { return m_pMsg->m_nMinItems; }
+            set { m_pMsg->m_nMinItems = value; }
+        }
+
+        [HandleProcessCorruptedStateExceptions]
+        protected override void Dispose([MarshalAs(UnmanagedType.U1)] bool b)
+        {
+            // Native memory is freed before base disposal whether called explicitly or from the
+            // finalizer.
+            if (b)
+                try
+                {
+                    FreeNativeMessage();
+                }
+                finally
+                {
+                    base.Dispose(true);
+                }
+            else
+                try
+                {
+                    FreeNativeMessage();
+                }
+                finally
+                {
+                    base.Dispose(false);
+                }
+        }
+    };
+}

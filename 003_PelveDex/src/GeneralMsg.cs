@@ -1,0 +1,59 @@
+using System.Runtime.CompilerServices;
+using System.Runtime.ExceptionServices;
+using System.Runtime.InteropServices;
+
+namespace PelveDex
+{
+    public partial class GeneralMsg : BaseMsg
+    {
+        #region instance data
+
+        /// <summary>
+        /// Owned native message holding an action code and one string value.
+        /// </summary>
+        unsafe CGeneralMsg* m_pMsg = null;
+        #endregion // instance data
+
+        private void ReleaseMessage()
+        {
+            FreeNativeMessage();
+        }
+
+        public unsafe int m_nAction
+        {
+            get { return m_pMsg->m_nAction; }
+            set { m_pMsg->m_nAction = value; }
+        }
+        public unsafe string m_strValue
+        {
+            // Returns a new managed copy on each read; the native value cannot be set through this
+            // wrapper.
+            get { return new string((char *)m_pMsg->m_sValue.m_strValue); } 
+        }
+
+        [HandleProcessCorruptedStateExceptions]
+        protected override void Dispose([MarshalAs(UnmanagedType.U1)] bool b)
+        {
+            // Frees native memory before base disposal, with the base call in finally so it always
+            // runs.
+            if (b)
+                try
+                {
+                    FreeNativeMessage();
+                }
+                finally
+                {
+                    base.Dispose(true);
+                }
+            else
+                try
+                {
+                    FreeNativeMessage();
+                }
+                finally
+                {
+                    base.Dispose(false);
+                }
+        }
+    };
+}
