@@ -136,7 +136,7 @@ Public Class Connect
         applicationObject = application
         addInInstance = addInInst
 
-        ExcelHandle = New ExcelHandle(application)
+        ExcelHandle = New ExcelHandleClass(application)
 
         Dim strTitle As Object
         strTitle = "RTD Link"

@@ -8,7 +8,7 @@ Namespace TaldeDex
 ''' registrations.
 ''' </summary>
 <Guid("DC9711C9-628C-4C44-9EE0-FD0422EEE774"), ProgId("TaldeDex.ExcelHandle")> _
-Public Class ExcelHandle
+Public Class ExcelHandleClass
 
     'Global Vars
     Dim WithEvents m_ExcelApp As Microsoft.Office.Interop.Excel.Application

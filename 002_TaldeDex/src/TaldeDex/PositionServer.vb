@@ -4,7 +4,7 @@ Imports SterlingLib
 
 Namespace TaldeDex
 <ComVisible(True), ProgId("Position.Server"), Guid("E53A5899-D861-4045-AEE1-CBFBF9B24258")> _
-Public Class PositionServer : Implements Microsoft.Office.Interop.Excel.IRtdServer
+Public Class PositionServerClass : Implements Microsoft.Office.Interop.Excel.IRtdServer
 
     Dim m_ExcelRTDUpdate As Excel.IRTDUpdateEvent
 

@@ -152,7 +152,7 @@ End Class
 <ProgId("Quote.Server")> _
 <Guid("29EF663A-2B64-4719-99DC-49ED94BF2FD6")> _
 <ComVisible(True)> _
-Public Class QuoteServer
+Public Class QuoteServerClass
     Implements Excel.IRtdServer
 
     Private m_ExcelRTDUpdate As Excel.IRTDUpdateEvent

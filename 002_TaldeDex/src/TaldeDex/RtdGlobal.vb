@@ -11,7 +11,7 @@ Namespace TaldeDex
 <System.Runtime.InteropServices.Guid("53312f04-E957-4921-91FB-2AFFC180EECD"), System.Runtime.InteropServices.ProgId("TaldeDex.Global")>
 Module RtdGlobal
 
-    Public ExcelHandle As ExcelHandle
+    Public ExcelHandle As ExcelHandleClass
 
 
     Public Const SWP_NOMOVE = 2
@@ -32,8 +32,8 @@ Module RtdGlobal
     Public ELLEDORApp As SterlingLib.ELLEDORApp
     Public WithEvents ELLEDORPosition As SterlingLib.ELLEDORPosition
     Public WithEvents ELLEDORQuote As SterlingLib.ELLEDORQuote
-    Public PositionServer As PositionServer
-    Public QuoteServer As QuoteServer
+    Public PositionServer As PositionServerClass
+    Public QuoteServer As QuoteServerClass
 
     'Form references to maintian uniqueness
     Public formAbout As About

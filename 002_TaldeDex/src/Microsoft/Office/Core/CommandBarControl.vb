@@ -13,7 +13,7 @@ Public Interface CommandBarControl
 
 #Region "Methods"
     <DispId(1610874887)> _
-    Sub [Delete](<InAttribute(), OptionalAttribute(), MarshalAs(UnmanagedType.Struct)> ByVal Temporary As [Object])
+    Sub [Delete](<InAttribute(), OptionalAttribute(), MarshalAs(UnmanagedType.Struct)> Optional ByVal Temporary As [Object] = Nothing)
 #End Region
 End Interface
 End Namespace

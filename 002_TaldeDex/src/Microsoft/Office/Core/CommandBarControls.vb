@@ -17,7 +17,7 @@ Public Interface CommandBarControls
     ''' Every argument is optional; omitted ones are sent as missing so Office applies its defaults.
     ''' </summary>
     <DispId(1610809344)> _
-    Function Add(<InAttribute(), OptionalAttribute(), MarshalAs(UnmanagedType.Struct)> ByVal Type As [Object], <InAttribute(), OptionalAttribute(), MarshalAs(UnmanagedType.Struct)> ByVal Id As [Object], <InAttribute(), OptionalAttribute(), MarshalAs(UnmanagedType.Struct)> ByVal Parameter As [Object], <InAttribute(), OptionalAttribute(), MarshalAs(UnmanagedType.Struct)> ByVal Before As [Object], <InAttribute(), OptionalAttribute(), MarshalAs(UnmanagedType.Struct)> ByVal Temporary As [Object]) As <MarshalAs(UnmanagedType.Interface)> CommandBarControl
+    Function Add(<InAttribute(), OptionalAttribute(), MarshalAs(UnmanagedType.Struct)> Optional ByVal Type As [Object] = Nothing, <InAttribute(), OptionalAttribute(), MarshalAs(UnmanagedType.Struct)> Optional ByVal Id As [Object] = Nothing, <InAttribute(), OptionalAttribute(), MarshalAs(UnmanagedType.Struct)> Optional ByVal Parameter As [Object] = Nothing, <InAttribute(), OptionalAttribute(), MarshalAs(UnmanagedType.Struct)> Optional ByVal Before As [Object] = Nothing, <InAttribute(), OptionalAttribute(), MarshalAs(UnmanagedType.Struct)> Optional ByVal Temporary As [Object] = Nothing) As <MarshalAs(UnmanagedType.Interface)> CommandBarControl
 #End Region
 
     ''' <summary>

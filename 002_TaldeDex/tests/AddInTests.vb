@@ -1,0 +1,90 @@
+Imports ExcelStandIn
+Imports TaldeDex
+Imports Xunit
+
+''' <summary>
+''' The add-in's issue-2 jobs, run through the Excel stand-in as it connects the add-in. Each test
+''' starts the add-in as a fresh Excel would, with HOME and the terminal's data in a scratch folder
+''' and no $TaldeDex.ini beside the add-in.
+''' </summary>
+Public Class AddInTests
+    Implements IDisposable
+
+    Private m_Host As AddInHost
+    Private m_strScratch As String = Path.Combine(Path.GetTempPath(), "taldedex-" & Guid.NewGuid().ToString("N"))
+
+    Public Sub New()
+        Directory.CreateDirectory(m_strScratch)
+        Environment.SetEnvironmentVariable("HOME", m_strScratch)
+        Environment.SetEnvironmentVariable("ELLEDOR_TERMINAL_DIR", m_strScratch)
+        File.Delete(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "$TaldeDex.ini"))
+        StartExcel()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        m_Host.Shutdown()
+        Directory.Delete(m_strScratch, True)
+    End Sub
+
+    ''' <summary>
+    ''' OnDisconnection drops the module's collections; a new Excel process would have them anew.
+    ''' </summary>
+    Private Sub StartExcel()
+        RtdGlobal.cCurrentForms = New Collection
+        RtdGlobal.cQuoteLinkColumns = New Collection
+        RtdGlobal.cPositionLinkColumns = New Collection
+        RtdGlobal.cDragDropQuoteColumns = New Collection
+        RtdGlobal.cDragDropPositionColumns = New Collection
+        RtdGlobal.bRTDEnabled = False
+        m_Host = New AddInHost(GetType(Connect).Assembly.Location)
+        m_Host.Start("TaldeDex.Connect")
+    End Sub
+
+    <Fact>
+    Public Sub MenuIsBuiltAtStartupAndRemovedAtShutdown()
+        Dim menu As BarNode = m_Host.MenuBar.Item("RTDLink")
+        Assert.Equal(8, m_Host.MenuBar.Controls.IndexOf(menu) + 1)
+        Assert.Equal({"Enable RTD", "Quote Server...", "Position Server...", "Drag 'n Drop...", "Settings...", "About"}, menu.Controls.Select(Function(n) n.Caption))
+        Assert.Equal({True, False, False, False, True, True}, menu.Controls.Select(Function(n) n.Enabled))
+
+        m_Host.Shutdown()
+        Assert.Null(m_Host.MenuBar.Item("RTDLink"))
+    End Sub
+
+    <Fact>
+    Public Sub EnableRtdCreatesTheTerminalObjectsAndDisableClosesTheDialogs()
+        Dim menu As BarNode = m_Host.MenuBar.Item("RTDLink")
+        menu.Item("Enable RTD").Click()
+        Assert.Equal("Disable RTD", menu.Item(1).Caption)
+        Assert.Equal({True, True, True, True, True, True}, menu.Controls.Select(Function(n) n.Enabled))
+        Assert.NotNull(RtdGlobal.ELLEDORQuote)
+        Assert.NotNull(RtdGlobal.ELLEDORPosition)
+
+        menu.Item("Quote Server...").Click()
+        menu.Item("About").Click()
+        Assert.Equal(2, RtdGlobal.cCurrentForms.Count)
+
+        menu.Item("Disable RTD").Click()
+        Assert.Equal("Enable RTD", menu.Item(1).Caption)
+        Assert.Equal({True, False, False, False, True, True}, menu.Controls.Select(Function(n) n.Enabled))
+        Assert.Null(RtdGlobal.ELLEDORQuote)
+        Assert.Equal(0, RtdGlobal.cCurrentForms.Count)
+    End Sub
+
+    <Fact>
+    Public Sub SettingsAreWrittenAtShutdownAndReadAtTheNextStart()
+        RtdGlobal.cQuoteLinkColumns.Add("Last Price", "Last Price")
+        RtdGlobal.bPositionLinkHeaders = True
+        RtdGlobal.strPositionLinkUseText = "Account Only"
+        m_Host.Shutdown()
+
+        RtdGlobal.bPositionLinkHeaders = False
+        RtdGlobal.strPositionLinkUseText = ""
+        StartExcel()
+        Assert.Equal({"Last Price"}, RtdGlobal.cQuoteLinkColumns.Cast(Of String)())
+        Assert.True(RtdGlobal.bPositionLinkHeaders)
+        Assert.Equal("Account Only", RtdGlobal.strPositionLinkUseText)
+        Assert.Equal("RTDLink", RtdGlobal.strPrevMenuTitle)
+    End Sub
+
+End Class
