@@ -102,11 +102,13 @@ namespace PelveDex
         {
             // Copies the buffer up to its first null into a new managed string on every read.
             get { return new string(m_pMsg->m_strSourceHostName.m_chBuffer); }
+            set { NativeMsg.SetString(&m_pMsg->m_strSourceHostName, value); }
         }
 
         unsafe public string m_strSourceIp
         {
             get { return new string(m_pMsg->m_strSourceIp.m_chBuffer); }
+            set { NativeMsg.SetString(&m_pMsg->m_strSourceIp, value); }
         }
 
         unsafe public int m_nSourcePort

@@ -26,18 +26,22 @@ namespace PelveDex
         public unsafe string m_strSym
         {
             get { CSTRING tmp = m_pMsg->m_sSym; return new string((char*)tmp.m_strValue.data()); }
+            set { NativeMsg.SetString(&m_pMsg->m_sSym, value); }
          }
         public unsafe string m_strEndTime
         {
             get { CSTRING tmp = m_pMsg->m_sEndTime; return new string((char*)tmp.m_strValue.data()); }
+            set { NativeMsg.SetString(&m_pMsg->m_sEndTime, value); }
         }
         public unsafe string m_strStartTime
         {
             get { CSTRING tmp = m_pMsg->m_sStartTime; return new string((char*)tmp.m_strValue.data()); }
+            set { NativeMsg.SetString(&m_pMsg->m_sStartTime, value); }
         }
         public unsafe string m_strId
         {
             get { CSTRING tmp = m_pMsg->m_sId; return new string((char*)tmp.m_strValue.data()); }
+            set { NativeMsg.SetString(&m_pMsg->m_sId, value); }
         }
         public unsafe sbyte m_chExch
         {

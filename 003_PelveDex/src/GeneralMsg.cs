@@ -29,6 +29,7 @@ namespace PelveDex
             // Returns a new managed copy on each read; the native value cannot be set through this
             // wrapper.
             get { return new string((char *)m_pMsg->m_sValue.m_strValue); } 
+            set { NativeMsg.SetString(&m_pMsg->m_sValue, value); }
         }
 
         [HandleProcessCorruptedStateExceptions]

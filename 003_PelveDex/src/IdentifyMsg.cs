@@ -27,6 +27,7 @@ namespace PelveDex
                 // string is stored inline and zero-terminated.
                 return new string((char*)m_pMsg->m_pid.m_strValue._Bx._Buf);
             }
+            set { NativeMsg.SetString(&m_pMsg->m_pid, value); }
         }
 
         public unsafe int m_nProcessType

@@ -261,14 +261,14 @@ namespace PelveDex
 
 		/// <summary>
 		/// Replaces a borrowed message with a private copy that this wrapper owns. A message that
-		/// still has FLAG_NO_DELETE set is returned untouched. The copy comes from the native
+		/// this wrapper already owns is returned untouched. The copy comes from the native
 		/// allocator when FLAG_NATIVE_MEMORY is set and from the local heap otherwise.
 		/// </summary>
 		unsafe public override void Detach()
 		{
 			IntPtr pNew;
 
-            if ((m_usFlag & ElledorMessage.FLAG_NO_DELETE) != 0)
+            if ((m_usFlag & ElledorMessage.FLAG_NO_DELETE) == 0)
             {
                 return;
             }

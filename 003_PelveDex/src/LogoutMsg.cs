@@ -12,7 +12,7 @@ namespace PelveDex
 	/// <summary>
 	/// Managed view of a native CLogoutMsg, exposing only the station string.
 	/// </summary>
-	public class LogoutMsg : BaseMsg
+	public partial class LogoutMsg : BaseMsg
 	{
 		unsafe private CLogoutMsg * m_pMsg;
 
@@ -69,7 +69,7 @@ namespace PelveDex
 		}
 
 		/// <summary>
-		/// Copies a message this wrapper owns into a fresh block from the allocator
+		/// Copies a message this wrapper borrows into a fresh block from the allocator
 		/// FLAG_NATIVE_MEMORY selects. The copy is taken before Release frees the old block, and
 		/// the wrapper keeps the new one.
 		/// </summary>
@@ -77,7 +77,7 @@ namespace PelveDex
 		{
 			IntPtr pNew;
 
-            if ((m_usFlag & ElledorMessage.FLAG_NO_DELETE) != 0)
+            if ((m_usFlag & ElledorMessage.FLAG_NO_DELETE) == 0)
             {
                 return;
             }

@@ -77,7 +77,7 @@ namespace PelveDex
 		{
 			IntPtr pNew;
 
-            if ((m_usFlag & ElledorMessage.FLAG_NO_DELETE) != 0)
+            if ((m_usFlag & ElledorMessage.FLAG_NO_DELETE) == 0)
             {
                 return;
             }
