@@ -7,7 +7,7 @@ namespace PelveDex
     /// Reply carrying a list of account group entries, read via GetFirstAcct then repeated
     /// GetNextAcct.
     /// </summary>
-    unsafe public class AcctListRplyMsg : BaseMsg
+    unsafe public partial class AcctListRplyMsg : BaseMsg
     {
         CAcctListRplyMsg* m_pMsg;
         __POSITION* m_pos;

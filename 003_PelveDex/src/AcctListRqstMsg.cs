@@ -6,7 +6,7 @@ namespace PelveDex
     /// <summary>
     /// Request for the account list; holds only the station text.
     /// </summary>
-    unsafe public class AcctListRqstMsg : BaseMsg
+    unsafe public partial class AcctListRqstMsg : BaseMsg
     {
         CAcctListRqstMsg* m_pMsg;
 

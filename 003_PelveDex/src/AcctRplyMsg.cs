@@ -6,7 +6,7 @@ namespace PelveDex
     /// <summary>
     /// Reply holding full account entries, read via GetFirstAcct then repeated GetNextAcct.
     /// </summary>
-    unsafe public class AcctRplyMsg : BaseMsg
+    unsafe public partial class AcctRplyMsg : BaseMsg
     {
         CAcctRplyMsg* m_pMsg;
         __POSITION* m_pos;

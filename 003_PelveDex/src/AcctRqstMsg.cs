@@ -6,7 +6,7 @@ namespace PelveDex
     /// <summary>
     /// Request for accounts; holds only the station text.
     /// </summary>
-    unsafe public class AcctRqstMsg : BaseMsg
+    unsafe public partial class AcctRqstMsg : BaseMsg
     {
         CAcctRqstMsg* m_pMsg;
 

@@ -34,10 +34,12 @@ namespace PelveDex
         }
 
         /// <summary>
-        /// A new zeroed record of the message type, owned by this wrapper.
+        /// A new zeroed record of the message type, owned by this wrapper, in place of the bare
+        /// header a wrapper made through BaseMsg() holds.
         /// </summary>
         protected unsafe T* NewMsg<T>(MsgTypes nMsgType) where T : unmanaged
         {
+            FreeNativeMessage();
             T* p = (T*)NativeMsg.Alloc(sizeof(T));
             m_pMsg = (CBaseMsg*)p;
             m_tRecord = typeof(T);

@@ -13,7 +13,7 @@ namespace PelveDex
 	/// Managed view of a native CLoginMsg. Fields are read and written in place through m_pMsg;
 	/// nothing is cached, so every getter reflects the native memory at the moment of the call.
 	/// </summary>
-	public class LoginMsg : BaseMsg
+	public partial class LoginMsg : BaseMsg
 	{
 		unsafe private CLoginMsg * m_pMsg;
 
@@ -336,6 +336,7 @@ namespace PelveDex
 
 		public LoginMsg()
 		{
+			unsafe { m_pMsg = NewMsg<CLoginMsg>(MsgTypes.typeLoginMsg); }
 
 		}
 

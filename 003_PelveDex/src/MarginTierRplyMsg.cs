@@ -14,7 +14,7 @@ namespace PelveDex
 	/// Managed view of a native CMarginTierRplyMsg. m_listMarginTier is a managed list held beside
 	/// the native message and is not filled from it here.
 	/// </summary>
-	public class MarginTierRplyMsg : BaseMsg
+	public partial class MarginTierRplyMsg : BaseMsg
 	{
 		unsafe private CMarginTierRplyMsg * m_pMsg;
 		#region internal variables

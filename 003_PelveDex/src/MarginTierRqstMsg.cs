@@ -12,7 +12,7 @@ namespace PelveDex
 	/// <summary>
 	/// Managed view of a native CMarginTierRqstMsg, exposing only the station string.
 	/// </summary>
-	public class MarginTierRqstMsg : BaseMsg
+	public partial class MarginTierRqstMsg : BaseMsg
 	{
 		unsafe private CMarginTierRqstMsg * m_pMsg;
 

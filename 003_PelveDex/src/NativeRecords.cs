@@ -681,6 +681,13 @@ namespace PelveDex
         public CSZ m_achUser3;
         public CSZ m_achUser4;
         public CSZ m_achUser5;
+        // what StationUpdateMsg keeps outside its record: the entitlement words, the account,
+        // station and commission names and the routing list
+        public fixed int m_QuoteEntitlements[2];
+        [Items(typeof(CNameItem))] public CItemList m_AcctNames;
+        [Items(typeof(CNameItem))] public CItemList m_StationNames;
+        [Items(typeof(CNameItem))] public CItemList m_CommNames;
+        [Items(typeof(CRoutingItem))] public CItemList m_RoutingItems;
     }
 
     public unsafe struct CTradeUpdateItem

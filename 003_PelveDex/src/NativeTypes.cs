@@ -160,6 +160,14 @@ namespace PelveDex
     }
 
     /// <summary>
+    /// One name of a list of names (StationUpdateMsg's accounts, stations and commissions).
+    /// </summary>
+    public struct CNameItem
+    {
+        public CSZ m_szName;
+    }
+
+    /// <summary>
     /// The native form of a MarginTierItem.
     /// </summary>
     public struct CMarginTierItem

@@ -1155,7 +1155,7 @@ namespace PelveDex
 	/// Managed view of a native COrderListRplyMsg that holds a count of order update items and can
 	/// walk through them.
 	/// </summary>
-	public class OrderListRplyMsg : BaseMsg
+	public partial class OrderListRplyMsg : BaseMsg
 	{
 		unsafe private COrderListRplyMsg * m_pMsg;
 		#region internal variables

@@ -6,7 +6,7 @@ namespace PelveDex
     /// Managed wrapper over a native trade-list request; every property reads or writes the native
     /// struct directly through m_pMsg, so nothing is cached on the managed side.
     /// </summary>
-    public class TradeListRqstMsg : BaseMsg
+    public partial class TradeListRqstMsg : BaseMsg
         {
         private unsafe CTradeListRqstMsg* m_pMsg;
 

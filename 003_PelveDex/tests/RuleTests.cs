@@ -184,10 +184,12 @@ namespace PelveDex.Tests
             AcctUpdateMsg msg = Routed(new AcctUpdateMsg());
             msg.m_listMarginTier.Add(new MarginTierItem { m_chInstrument = (sbyte)'E', m_strAcct = "A1", m_chSide = (sbyte)'B', m_fFloorPrice = 5, m_chType1 = 1, m_fValue1 = 0.25, m_chType2 = 2, m_fValue2 = 0.5 });
             msg.m_listMarginTier.Add(new MarginTierItem { m_strAcct = "A2", m_fFloorPrice = 2.5 });
+            msg.m_chAction = (sbyte)'U';
+            msg.m_fDayBuyPower = 100000.5;
             BaseMsg rcvd = RoundTrip(msg);
             AcctUpdateMsg back = new AcctUpdateMsg(ref rcvd);
             back.ElledorDecode();
-            Assert.Equal(2, back.m_listMarginTier.Count);
+            Assert.Equal(((sbyte)'U', 100000.5, 2), (back.m_chAction, back.m_fDayBuyPower, back.m_listMarginTier.Count));
             MarginTierItem mt = back.m_listMarginTier[0];
             Assert.Equal(((sbyte)'E', "A1", (sbyte)'B', 5.0, (sbyte)1, 0.25, (sbyte)2, 0.5), (mt.m_chInstrument, mt.m_strAcct, mt.m_chSide, mt.m_fFloorPrice, mt.m_chType1, mt.m_fValue1, mt.m_chType2, mt.m_fValue2));
             Assert.Equal(("A2", 2.5), (back.m_listMarginTier[1].m_strAcct, back.m_listMarginTier[1].m_fFloorPrice));
