@@ -21,6 +21,7 @@ Namespace ExcelStandIn
             ' The add-in's command-bar interfaces are its own embedded types, found here by name.
             m_CommandBars = BarNode.NewCommandBars()
             m_App.CommandBars = m_CommandBars.Proxy(m_AddInAsm.GetType("Microsoft.Office.Core._CommandBars", True))
+            m_App.ProgIdFactory = AddressOf CreateObject
         End Sub
 
         Public ReadOnly Property Application As Excel.Application
@@ -63,6 +64,7 @@ Namespace ExcelStandIn
         Public Sub Shutdown()
             If m_Connect Is Nothing Then Return
             m_Connect.OnBeginShutdown(m_Custom)
+            m_App.CloseRtdServers()
             m_Connect.OnDisconnection(ext_DisconnectMode.ext_dm_HostShutdown, m_Custom)
             m_Connect = Nothing
         End Sub

@@ -12,6 +12,7 @@ Namespace Microsoft.Office.Interop.Excel
         Private m_Workbook As Workbook
         Private m_Selection As Range
         Private m_RTD As New RTD
+        Friend ReadOnly RtdEngine As New RtdEngine(Me)
 
         Public Sub New()
             m_Workbook = New Workbook(Me)
@@ -22,6 +23,19 @@ Namespace Microsoft.Office.Interop.Excel
         ''' The host sets this to the command bars it shows; the add-in reaches them late-bound.
         ''' </summary>
         Public Property CommandBars As Object
+
+        ''' <summary>
+        ''' The host sets this to create a class by its ProgId, as CreateObject does: the RTD servers
+        ''' that =RTD() formulas name.
+        ''' </summary>
+        Public Property ProgIdFactory As Func(Of String, Object)
+
+        ''' <summary>
+        ''' Terminates the RTD servers, as closing the workbook does.
+        ''' </summary>
+        Public Sub CloseRtdServers()
+            RtdEngine.TerminateAll()
+        End Sub
 
         Public ReadOnly Property ActiveWorkbook As Workbook
             Get

@@ -82,6 +82,7 @@ Namespace Microsoft.Office.Interop.Excel
                         c.Formula = strFormula
                         ' A formula's value is left for the host to work out; a constant is its own value.
                         c.Value = If(strFormula.StartsWith("="), Nothing, strFormula)
+                        m_Sheet.Application.RtdEngine.OnFormula(m_Sheet, c)
                     Next
                 Next
                 m_Sheet.OnChange(Me, True)
