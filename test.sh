@@ -9,10 +9,19 @@ status=0
 run() { "$@" 2>&1 | tee -a "$log" || { status=1; echo "FAILED: $*"; }; }
 
 # --- 003_PelveDex ---
+run dotnet test 003_PelveDex/tests/PelveDex.Tests.csproj
+run dotnet run --project 003_PelveDex/example
 
 # --- 001_StockChart ---
+run dotnet build 001_StockChart/StockChart.csproj
 
 # --- 002_TaldeDex ---
+# The add-in keeps $TaldeDex.ini in its base directory: the tests run from a scratch copy of their output.
+run dotnet build 002_TaldeDex/tests/Tests.vbproj -c Release
+taldedex=$(mktemp -d)
+cp -r 002_TaldeDex/tests/bin/Release/net48/. "$taldedex"
+run env HOME="$taldedex" xvfb-run -a mono "$taldedex/xunit.console.exe" "$taldedex/TaldeDex.Tests.dll" -noappdomain
+rm -rf "$taldedex"
 
 # --- summary: dotnet test's and xunit.console's closing lines ---
 read -r passed failed < <({

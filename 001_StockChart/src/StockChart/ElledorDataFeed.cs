@@ -357,22 +357,22 @@ namespace StockChart
         {
             switch ((int)msg.m_nMsgType)
             {
-                case (int)MsgTypesNet.IDENTIFY_MSG:
+                case (int)MsgTypesNet.typeIdentifyMsg:
                     _client.OnIdentifyMsg();
                     break;
-                case (int)MsgTypesNet.STATION_CONFIG_MSG:
+                case (int)MsgTypesNet.typeStationConfigMsg:
                     HandleStationConfigMsg(msg);
                     break;
-                case (int)MsgTypesNet.CHART_REPLY_MSG:
+                case (int)MsgTypesNet.typeChartRplyMsg:
                     HandleChartRplyMsg(msg);
                     break;
-                case (int)MsgTypesNet.QUOTE_MSG:
+                case (int)MsgTypesNet.typeQuoteMsg:
                     HandleQuoteMsg(msg);
                     break;
-                case (int)MsgTypesNet.QUOTE_RPLY_MSG:
+                case (int)MsgTypesNet.typeQuoteRplyMsg:
                     HandleQuoteRplyMsg(msg);
                     break;
-                case (int)MsgTypesNet.GENERAL_MSG:
+                case (int)MsgTypesNet.typeGeneralMsg:
                     HandleGeneralMsg(msg);
                     break;
             }
