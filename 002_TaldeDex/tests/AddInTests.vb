@@ -8,36 +8,10 @@ Imports Xunit
 ''' and no $TaldeDex.ini beside the add-in.
 ''' </summary>
 Public Class AddInTests
-    Implements IDisposable
-
-    Private m_Host As AddInHost
-    Private m_strScratch As String = Path.Combine(Path.GetTempPath(), "taldedex-" & Guid.NewGuid().ToString("N"))
+    Inherits AddInSession
 
     Public Sub New()
-        Directory.CreateDirectory(m_strScratch)
-        Environment.SetEnvironmentVariable("HOME", m_strScratch)
-        Environment.SetEnvironmentVariable("ELLEDOR_TERMINAL_DIR", m_strScratch)
-        File.Delete(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "$TaldeDex.ini"))
-        StartExcel()
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        m_Host.Shutdown()
-        Directory.Delete(m_strScratch, True)
-    End Sub
-
-    ''' <summary>
-    ''' OnDisconnection drops the module's collections; a new Excel process would have them anew.
-    ''' </summary>
-    Private Sub StartExcel()
-        RtdGlobal.cCurrentForms = New Collection
-        RtdGlobal.cQuoteLinkColumns = New Collection
-        RtdGlobal.cPositionLinkColumns = New Collection
-        RtdGlobal.cDragDropQuoteColumns = New Collection
-        RtdGlobal.cDragDropPositionColumns = New Collection
-        RtdGlobal.bRTDEnabled = False
-        m_Host = New AddInHost(GetType(Connect).Assembly.Location)
-        m_Host.Start("TaldeDex.Connect")
+        MyBase.New("", "")
     End Sub
 
     <Fact>

@@ -7,9 +7,6 @@ Imports TaldeDex
 Imports Xunit
 Imports Excel = Microsoft.Office.Interop.Excel
 
-' The add-in keeps its state in module globals, so no two tests may run at once.
-<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
-
 ''' <summary>
 ''' The add-in's dialog jobs (issue 3: Quote Link, Position Link, Drag 'n Drop, Settings), driven
 ''' through its menu, dialogs and cells in the Excel stand-in, on positions from the terminal
@@ -17,47 +14,19 @@ Imports Excel = Microsoft.Office.Interop.Excel
 ''' calls Excel's thread, and the tests pump it while they wait.
 ''' </summary>
 Public Class DialogTests
-    Implements IDisposable
+    Inherits AddInSession
 
     Private Const POSITIONS As String = "bstrSym=IBM bstrInstrument=E bstrAcct=ACCT1 nOpeningPosition=100" & vbLf &
         "bstrSym=MSFT bstrInstrument=E bstrAcct=ACCT1 nSharesBot=200" & vbLf &
         "bstrSym=IBM bstrInstrument=E bstrAcct=ACCT2 nSharesSld=50" & vbLf
 
-    Private m_Host As AddInHost
-    Private m_Sheet As Excel.Worksheet
-    Private m_strScratch As String = Path.Combine(Path.GetTempPath(), "taldedex-" & Guid.NewGuid().ToString("N"))
-
     Public Sub New()
-        Directory.CreateDirectory(m_strScratch)
-        Environment.SetEnvironmentVariable("HOME", m_strScratch)
-        Environment.SetEnvironmentVariable("ELLEDOR_TERMINAL_DIR", m_strScratch)
-        File.WriteAllText(Path.Combine(m_strScratch, "positions.txt"), POSITIONS)
-        File.Delete(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "$TaldeDex.ini"))
+        MyBase.New("", POSITIONS)
         Thread.CurrentThread.CurrentCulture = CultureInfo.InvariantCulture
-        ' A fresh Excel process: OnDisconnection dropped the module's collections.
-        For Each f As FieldInfo In GetType(RtdGlobal).GetFields()
-            If f.FieldType Is GetType(Collection) Then f.SetValue(Nothing, New Collection)
-            If f.FieldType Is GetType(Boolean) Then f.SetValue(Nothing, False)
-        Next
-        RtdGlobal.QuoteServer = Nothing
-        RtdGlobal.PositionServer = Nothing
-        m_Host = New AddInHost(GetType(Connect).Assembly.Location)
-        m_Host.Start("TaldeDex.Connect")
-        m_Sheet = CType(m_Host.Application.ActiveSheet, Excel.Worksheet)
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        m_Host.Shutdown()
-        Directory.Delete(m_strScratch, True)
     End Sub
 
 #Region "What the user does"
-    Private Sub Click(ByVal strItem As String)
-        m_Host.MenuBar.Item("RTDLink").Item(strItem).Click()
-    End Sub
-
     Private Sub EnableRtd()
-        SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
         Click("Enable RTD")
     End Sub
 
@@ -101,17 +70,6 @@ Public Class DialogTests
         Return strMessage
     End Function
 
-    ''' <summary>
-    ''' Lets the terminal's calls in until the condition holds.
-    ''' </summary>
-    Private Shared Sub WaitFor(ByVal condition As Func(Of Boolean))
-        Dim sw As Stopwatch = Stopwatch.StartNew()
-        Do Until condition()
-            Assert.True(sw.ElapsedMilliseconds < 10000, "timed out")
-            Application.DoEvents()
-            Thread.Sleep(10)
-        Loop
-    End Sub
 #End Region
 
 #Region "What the sheet shows"

@@ -1,5 +1,3 @@
-Imports System.Reflection
-Imports System.Threading
 Imports ExcelStandIn
 Imports SterlingLib
 Imports TaldeDex
@@ -11,61 +9,22 @@ Imports Excel = Microsoft.Office.Interop.Excel
 ''' fed by the terminal stand-in's files in a scratch folder, and the rules those jobs rest on.
 ''' </summary>
 Public Class RtdTests
-    Implements IDisposable
-
-    Private m_Host As AddInHost
-    Private m_Sheet As Excel.Worksheet
-    Private m_strScratch As String = Path.Combine(Path.GetTempPath(), "taldedex-" & Guid.NewGuid().ToString("N"))
+    Inherits AddInSession
 
     Private Const IBM As String = "bstrSymbol=IBM fLastPrice=121.5 fClosePrice=120 fBidPrice=121.4 fAskPrice=121.6 fEps=9.5 nSharesOutstanding=900000000"
     Private Const OTHERS As String = "bstrSymbol=MSFT fLastPrice=415 fClosePrice=410 bValidIndicators=1 fIndicatorHigh=416.5 fIndicatorLow=414" & vbLf &
                                      "bstrSymbol=XYZ fLastPrice=20 fClosePrice=21 nMdxMsgType=1 nImbalance=25000"
 
-    ''' <summary>
-    ''' A fresh Excel process: the module's state anew, no $TaldeDex.ini, the terminal's files here.
-    ''' </summary>
     Public Sub New()
-        Directory.CreateDirectory(m_strScratch)
-        Environment.SetEnvironmentVariable("HOME", m_strScratch)
-        Environment.SetEnvironmentVariable("ELLEDOR_TERMINAL_DIR", m_strScratch)
-        File.Delete(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "$TaldeDex.ini"))
-        ' The terminal's events and the RTD refreshes come to this thread one at a time, as to
-        ' Excel's; WaitFor pumps them.
-        SynchronizationContext.SetSynchronizationContext(New System.Windows.Forms.WindowsFormsSynchronizationContext())
-        For Each f As FieldInfo In GetType(RtdGlobal).GetFields()
-            If f.FieldType Is GetType(Collection) Then f.SetValue(Nothing, New Collection)
-            If f.FieldType Is GetType(Boolean) Then f.SetValue(Nothing, False)
-        Next
-        File.WriteAllText(Path.Combine(m_strScratch, "quotes.txt"), IBM & vbLf & OTHERS)
-        File.WriteAllText(Path.Combine(m_strScratch, "positions.txt"), "bstrSym=IBM bstrInstrument=E bstrAcct=ACCT1 nOpeningPosition=100 fPositionCost=-12000 fClosePrice=120 fReal=50")
-        m_Host = New AddInHost(GetType(Connect).Assembly.Location)
-        m_Host.Start("TaldeDex.Connect")
+        MyBase.New(IBM & vbLf & OTHERS, "bstrSym=IBM bstrInstrument=E bstrAcct=ACCT1 nOpeningPosition=100 fPositionCost=-12000 fClosePrice=120 fReal=50")
         m_Host.Application.RTD.ThrottleInterval = 50
-        m_Sheet = CType(m_Host.Application.ActiveSheet, Excel.Worksheet)
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        m_Host.Shutdown()
-        Directory.Delete(m_strScratch, True)
     End Sub
 
     Private Function Cell(ByVal strAddress As String) As Object
         Return m_Sheet.Range(strAddress).Value
     End Function
 
-    ''' <summary>
-    ''' Lets the terminal's events and the RTD refreshes run until the condition holds.
-    ''' </summary>
-    Private Sub WaitFor(ByVal bCondition As Func(Of Boolean))
-        Dim watch As Diagnostics.Stopwatch = Diagnostics.Stopwatch.StartNew()
-        Do Until bCondition() OrElse watch.Elapsed.TotalSeconds > 20
-            System.Windows.Forms.Application.DoEvents()
-            Thread.Sleep(10)
-        Loop
-        Assert.True(bCondition())
-    End Sub
-
-    Private Sub WaitFor(ByVal strAddress As String, ByVal fValue As Double)
+    Private Overloads Sub WaitFor(ByVal strAddress As String, ByVal fValue As Double)
         WaitFor(Function() TypeOf Cell(strAddress) Is Double AndAlso Math.Abs(CDbl(Cell(strAddress)) - fValue) < 0.000001)
     End Sub
 
