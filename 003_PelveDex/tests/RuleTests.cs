@@ -74,8 +74,8 @@ namespace PelveDex.Tests
                 rcv.Receive(Encoding.ASCII.GetBytes(Frame(MsgTypesNet.typeGeneralMsg, strBody)));
                 Assert.False(rcv.m_listRoutingOk[0], strBody);
             }
-            BaseMsg rcvd = Receive(Frame(MsgTypesNet.typeGeneralMsg, "3=host~4=10.0.0.1~5=1~6=4294967295~40=1~"));
-            Assert.Equal(("host", "10.0.0.1", 1, -1), (rcvd.m_strSourceHostName, rcvd.m_strSourceIp, rcvd.m_nSourcePort, rcvd.m_nSourceThreadId));
+            BaseMsg rcvd = Receive(Frame(MsgTypesNet.typeGeneralMsg, "3=host~4=127.0.0.2~5=1~6=4294967295~40=1~"));
+            Assert.Equal(("host", "127.0.0.2", 1, -1), (rcvd.m_strSourceHostName, rcvd.m_strSourceIp, rcvd.m_nSourcePort, rcvd.m_nSourceThreadId));
             Assert.False(rcvd.IsReject());
             BaseMsg reject = Receive(Frame(MsgTypesNet.typeGeneralMsg, ROUTING + "9=1~10=33~"));
             Assert.True(reject.IsReject() && reject.IsRejectReason(MsgRejectReasonsNet.rejectInvalidSym));

@@ -1,4 +1,4 @@
-' Stand-in for the terminal COM library's application object (SterlingLib.ELLEDORApp and its
+' Stand-in for the terminal COM library's application object (ELLEDORApp and its
 ' creatable class ELLEDORAppClass), fed by the terminal stand-in in Terminal.vb.
 
 ''' <summary>

@@ -1,4 +1,4 @@
-' Stand-in for the terminal COM library's position object (SterlingLib.ELLEDORPosition and its
+' Stand-in for the terminal COM library's position object (ELLEDORPosition and its
 ' creatable class ELLEDORPositionClass): the positions come from the terminal stand-in's
 ' positions.txt (Terminal.vb) as XML events.
 Imports System.Threading

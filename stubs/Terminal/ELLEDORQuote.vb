@@ -1,4 +1,4 @@
-' Stand-in for the terminal COM library's quote object (SterlingLib.ELLEDORQuote and its creatable
+' Stand-in for the terminal COM library's quote object (ELLEDORQuote and its creatable
 ' class ELLEDORQuoteClass): symbols registered here get their quotes from the terminal stand-in's
 ' quotes.txt (Terminal.vb) as XML events.
 Imports System.Linq

@@ -1,4 +1,4 @@
-' Stand-in for the record types of the terminal's COM library (SterlingLib). The terminal sends
+' Stand-in for the record types of the terminal's COM library. The terminal sends
 ' them to the add-in as the XML that XmlSerializer writes for them, so the field names here are the
 ' element names in that XML, and the names the data files use. Flags are integers, nonzero is true.
 

@@ -1,4 +1,4 @@
-' Stand-in for the trading terminal behind the ELLEDOR classes of its COM library (SterlingLib).
+' Stand-in for the trading terminal behind the ELLEDOR classes of its COM library.
 ' The terminal's quotes and positions are plain text files in one folder, which the user edits:
 ' the folder named by the ELLEDOR_TERMINAL_DIR environment variable, else the "terminal" folder
 ' beside this assembly.
