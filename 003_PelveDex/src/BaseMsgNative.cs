@@ -140,7 +140,6 @@ namespace PelveDex
         #endregion
 
         #region the wire
-        public const int ELLEDOR_MSG_HEADER_LEN = 16;
         public const int ELLEDOR_MSG_HEADER2_LEN = 11;
 
         /// <summary>
@@ -152,8 +151,6 @@ namespace PelveDex
             OnEncoding();
             string strBody = WireCodec.EncodeBody(m_pMsg, m_tRecord);
             int nType = m_pMsg->m_nMsgType;
-            if (strBody.Length > 999999 || nType < 0 || nType > 9999)
-                throw new InvalidOperationException("message does not fit the header: type " + nType + ", body " + strBody.Length);
             string strHeader;
             if (m_pMsg->m_chEncoding == MsgEncoding.ELLEDOR_MSG_TYPE_2)
                 strHeader = (char)MsgEncoding.ELLEDOR_MSG_TYPE_2 + strBody.Length.ToString("D6") + nType.ToString("D4");

@@ -9,8 +9,8 @@ namespace PelveDex
         #region instance data
 
         /// <summary>
-        /// Native request message; string fields are read-only copies, and numeric fields are
-        /// written straight into it.
+        /// Native request message; string fields are copied out of it and into it, and numeric
+        /// fields are written straight into it.
         /// </summary>
         unsafe CChartRqstMsg* m_pMsg = null;
         #endregion // instance data

@@ -26,8 +26,7 @@ namespace PelveDex
         }
         public unsafe string m_strValue
         {
-            // Returns a new managed copy on each read; the native value cannot be set through this
-            // wrapper.
+            // Returns a new managed copy on each read; the setter writes it into the record.
             get { return new string((char *)m_pMsg->m_sValue.m_strValue); } 
             set { NativeMsg.SetString(&m_pMsg->m_sValue, value); }
         }

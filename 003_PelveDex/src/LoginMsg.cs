@@ -282,7 +282,7 @@ namespace PelveDex
 				pNew = (IntPtr)malloc(sizeof(CLoginMsg));
 			}
 
-			// The copy has to be made before Release, because Release may free the source block.
+			// The source block is borrowed, so Release frees nothing; it only lets go of it.
 			memmove(pNew, (IntPtr)m_pMsg, new UIntPtr((uint)sizeof(CLoginMsg)));
 
 			Release();

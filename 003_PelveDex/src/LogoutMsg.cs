@@ -70,7 +70,7 @@ namespace PelveDex
 
 		/// <summary>
 		/// Copies a message this wrapper borrows into a fresh block from the allocator
-		/// FLAG_NATIVE_MEMORY selects. The copy is taken before Release frees the old block, and
+		/// FLAG_NATIVE_MEMORY selects. Release lets go of the old block without freeing it, and
 		/// the wrapper keeps the new one.
 		/// </summary>
 		unsafe public override void Detach()

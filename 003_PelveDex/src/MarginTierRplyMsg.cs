@@ -70,8 +70,8 @@ namespace PelveDex
 		}
 
 		/// <summary>
-		/// Takes a private copy of the whole native struct, copied before the old block is
-		/// released, and clears FLAG_NO_DELETE so this wrapper frees the copy later.
+		/// Takes a private copy of the whole native struct, lets go of the borrowed block without
+		/// freeing it, and clears FLAG_NO_DELETE so this wrapper frees the copy later.
 		/// </summary>
 		unsafe public override void Detach()
 		{

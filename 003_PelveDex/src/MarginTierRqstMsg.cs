@@ -68,8 +68,8 @@ namespace PelveDex
 		}
 
 		/// <summary>
-		/// Copies the struct into memory from the allocator FLAG_NATIVE_MEMORY selects, releases
-		/// the old block only after the copy is made, and keeps ownership of the new block.
+		/// Copies the struct into memory from the allocator FLAG_NATIVE_MEMORY selects, lets go of
+		/// the borrowed block without freeing it, and keeps ownership of the new block.
 		/// </summary>
 		unsafe public override void Detach()
 		{

@@ -43,53 +43,10 @@ namespace PelveDex
     }
 
     /// <summary>
-    /// The native reject reasons, numbered as MsgRejectReasonsNet.
+    /// The native reject reason type; it holds MsgRejectReasonsNet's values.
     /// </summary>
     public enum MsgRejectReasons : int
     {
-        rejectLast = (int)MsgRejectReasonsNet.rejectLast,
-        rejectCritical = (int)MsgRejectReasonsNet.rejectCritical,
-        rejectMaxFailedLogins = (int)MsgRejectReasonsNet.rejectMaxFailedLogins,
-        rejectStaleOrder = (int)MsgRejectReasonsNet.rejectStaleOrder,
-        rejectEasyToBorrowOnly = (int)MsgRejectReasonsNet.rejectEasyToBorrowOnly,
-        rejectNx30SecRule = (int)MsgRejectReasonsNet.rejectNx30SecRule,
-        rejectMocMktImb = (int)MsgRejectReasonsNet.rejectMocMktImb,
-        rejectBulletNotRequired = (int)MsgRejectReasonsNet.rejectBulletNotRequired,
-        rejectNxRules = (int)MsgRejectReasonsNet.rejectNxRules,
-        rejectInvalidSym = (int)MsgRejectReasonsNet.rejectInvalidSym,
-        rejectDupeLogin = (int)MsgRejectReasonsNet.rejectDupeLogin,
-        rejectVersion = (int)MsgRejectReasonsNet.rejectVersion,
-        rejectHardToBorrow = (int)MsgRejectReasonsNet.rejectHardToBorrow,
-        rejectTltcMoc = (int)MsgRejectReasonsNet.rejectTltcMoc,
-        rejectPosTradingLmt = (int)MsgRejectReasonsNet.rejectPosTradingLmt,
-        rejectDupeStation = (int)MsgRejectReasonsNet.rejectDupeStation,
-        rejectInvalidGroupId = (int)MsgRejectReasonsNet.rejectInvalidGroupId,
-        rejectDupeAcct = (int)MsgRejectReasonsNet.rejectDupeAcct,
-        rejectNotSupported = (int)MsgRejectReasonsNet.rejectNotSupported,
-        rejectTenSecRule = (int)MsgRejectReasonsNet.rejectTenSecRule,
-        rejectBuyingPower = (int)MsgRejectReasonsNet.rejectBuyingPower,
-        rejectDollarLimit = (int)MsgRejectReasonsNet.rejectDollarLimit,
-        rejectShareLimit = (int)MsgRejectReasonsNet.rejectShareLimit,
-        rejectTltc = (int)MsgRejectReasonsNet.rejectTltc,
-        rejectInvalidQty = (int)MsgRejectReasonsNet.rejectInvalidQty,
-        rejectInvalidSeqNo = (int)MsgRejectReasonsNet.rejectInvalidSeqNo,
-        rejectNoChange = (int)MsgRejectReasonsNet.rejectNoChange,
-        rejectDupeSeqNo = (int)MsgRejectReasonsNet.rejectDupeSeqNo,
-        rejectError = (int)MsgRejectReasonsNet.rejectError,
-        rejectInvalidDest = (int)MsgRejectReasonsNet.rejectInvalidDest,
-        rejectInvalidAcct = (int)MsgRejectReasonsNet.rejectInvalidAcct,
-        rejectNoSeqNoAvailable = (int)MsgRejectReasonsNet.rejectNoSeqNoAvailable,
-        rejectDupeClOrdId = (int)MsgRejectReasonsNet.rejectDupeClOrdId,
-        rejectCannotCreate = (int)MsgRejectReasonsNet.rejectCannotCreate,
-        rejectOrderClosed = (int)MsgRejectReasonsNet.rejectOrderClosed,
-        rejectPendingReplace = (int)MsgRejectReasonsNet.rejectPendingReplace,
-        rejectPendingCancel = (int)MsgRejectReasonsNet.rejectPendingCancel,
-        rejectCannotRoute = (int)MsgRejectReasonsNet.rejectCannotRoute,
-        rejectNotFound = (int)MsgRejectReasonsNet.rejectNotFound,
-        rejectAccessDenied = (int)MsgRejectReasonsNet.rejectAccessDenied,
-        rejectInvalidPassword = (int)MsgRejectReasonsNet.rejectInvalidPassword,
-        rejectUnknownPid = (int)MsgRejectReasonsNet.rejectUnknownPid,
-        rejectUnknown = (int)MsgRejectReasonsNet.rejectUnknown,
     }
 
     /// <summary>

@@ -580,6 +580,7 @@ namespace PelveDex
         public int m_nFeatures7;
         public int m_nFeatures8;
         public bool m_bChart;
+        public bool m_bLoggedIn;
         public CSZ m_acExpireDate;
         public CSZ m_acExpireDateLite;
         public CSZ m_acExpireDateScanner;

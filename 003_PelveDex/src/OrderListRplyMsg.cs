@@ -1300,7 +1300,7 @@ namespace PelveDex
 		/// <summary>
 		/// Copies the whole struct into memory this wrapper owns, using the allocator
 		/// FLAG_NATIVE_MEMORY picks. Items obtained earlier still point into the old block, which
-		/// Release may free.
+		/// its owner frees.
 		/// </summary>
 		unsafe public override void Detach()
 		{
@@ -1320,7 +1320,7 @@ namespace PelveDex
 				pNew = (IntPtr)malloc(sizeof(COrderListRplyMsg));
 			}
 
-			// The copy is made before Release because Release may free the source.
+			// The source is borrowed, so Release frees nothing; it only lets go of it.
 			memmove(pNew, (IntPtr)m_pMsg, new UIntPtr((uint)sizeof(COrderListRplyMsg)));
 
 			Release();

@@ -69,14 +69,10 @@ namespace PelveDex
             get { return m_pItem->m_fPosCostLmt; }
             set { m_pItem->m_fPosCostLmt = value; }
         }
-        /// <summary>
-        /// The setter is empty, so assigning this limit is silently ignored and the native value
-        /// stays as received.
-        /// </summary>
         unsafe public int m_nOpenOrderLmt
         {
             get { return m_pItem->m_nOpenOrderLmt; }
-            set { }
+            set { m_pItem->m_nOpenOrderLmt = value; }
         }
         /// <summary>
         /// The enumerators hand back an item with a null pointer when the list is exhausted; test

@@ -86,14 +86,10 @@ namespace PelveDex
             get { return m_pMsg->m_nRegionFlags; }
             set { m_pMsg->m_nRegionFlags = value; }
         }
-        /// <summary>
-        /// The setter does nothing; lite mode can be read but assigning it leaves the native value
-        /// unchanged.
-        /// </summary>
         unsafe public sbyte m_chLiteMode
         {
             get { return m_pMsg->m_chLiteMode; }
-            set { }
+            set { m_pMsg->m_chLiteMode = value; }
         }
         unsafe public int m_nSymbolLimitLite
         {

@@ -131,14 +131,10 @@ namespace PelveDex
             set { m_pItem->m_bChart = value; }
         }
 
-        /// <summary>
-        /// Reads and writes the same native chart flag as m_bChart, so setting one changes the
-        /// other.
-        /// </summary>
         unsafe public bool m_bLoggedIn
         {
-            get { return m_pItem->m_bChart; }
-            set { m_pItem->m_bChart = value; }
+            get { return m_pItem->m_bLoggedIn; }
+            set { m_pItem->m_bLoggedIn = value; }
         }
 
         /// <summary>

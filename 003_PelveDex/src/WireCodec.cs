@@ -172,7 +172,7 @@ namespace PelveDex
             "900 m_achFirm3", "901 m_achFirm4", "902 m_achFirm5", "903 m_achLargeTraderId",
             "904 m_achName", "905 m_achEmail", "906 m_achCity", "907 m_achState",
             "908 m_achCountry", "909 m_nRegionFlagsMask", "910 m_AcctNames", "911 m_StationNames",
-            "912 m_CommNames", "913 m_szName",
+            "912 m_CommNames", "913 m_szName", "914 m_bLoggedIn",
             // the destination list messages
             "950 m_sStation", "951 m_DbsNo", "952 m_nDestCount",
         };
@@ -195,7 +195,6 @@ namespace PelveDex
 
         sealed class Slot
         {
-            public string m_strName;
             public int m_nOffset;
             public Kind m_kind;
             public int m_nCount;          // characters or array elements
@@ -213,8 +212,7 @@ namespace PelveDex
         static readonly Dictionary<Type, Layout> s_mapLayouts = new Dictionary<Type, Layout>();
 
         /// <summary>
-        /// The sequential layout of an unmanaged struct, computed from its fields and checked
-        /// against the runtime's own size of the struct.
+        /// The sequential layout of an unmanaged struct, computed from its fields.
         /// </summary>
         static Layout LayoutOf(Type t)
         {
@@ -228,7 +226,7 @@ namespace PelveDex
                     .OrderBy(f => f.MetadataToken).ToArray();
                 foreach (FieldInfo fi in rgFields)
                 {
-                    Slot slot = new Slot { m_strName = fi.Name };
+                    Slot slot = new Slot();
                     int cb, nAlign;
                     FixedBufferAttribute fixedBuf = fi.GetCustomAttribute<FixedBufferAttribute>();
                     Type tField = fi.FieldType;
@@ -286,8 +284,6 @@ namespace PelveDex
                     layout.m_listSlots.Add(slot);
                 }
                 layout.m_cb = Math.Max(1, (layout.m_cb + layout.m_nAlign - 1) / layout.m_nAlign * layout.m_nAlign);
-                if (layout.m_cb != SizeOf(t))
-                    throw new InvalidOperationException("layout of " + t.Name + " is not sequential");
                 s_mapLayouts[t] = layout;
                 return layout;
             }

@@ -160,6 +160,9 @@ namespace PelveDex.Tests
             Assert.Equal(("NSDQ", "GS", "ARCA", 2), (si.m_listRouting[0].m_strDest, si.m_listRouting[0].m_strGiveup, si.m_listRouting[1].m_strDest, si.m_listRouting.Count));
             StationItem si2 = list.GetNextStationItem();
             Assert.Equal(("ST2", 0), (si2.m_strStation, si2.m_listRouting.Count));
+            si.m_bLoggedIn = true;
+            StationItem siBack = Back(list, b => new StationListRplyMsg(ref b)).GetFirstStationItem();
+            Assert.Equal((true, false), (siBack.m_bLoggedIn, siBack.m_bChart));
 
             // the update takes copies of the routing items it was given
             StationUpdateMsg msg = Routed(new StationUpdateMsg());
@@ -196,6 +199,8 @@ namespace PelveDex.Tests
             Assert.Equal(("ACCT1", "NSDQ", "EQ", (sbyte)'L', 0.25, 5000, 20), (ri.m_strAcct, ri.m_strDest, ri.m_strProduct, ri.m_chType, ri.m_fMargin, ri.m_nQtyLmt, ri.m_nOpenOrderLmt));
             Assert.Equal("ACCT2", rply.GetNextRiskItem().m_strAcct);
             Assert.True(rply.GetNextRiskItem().isNull());
+            ri.m_nOpenOrderLmt = 30;
+            Assert.Equal(30, Back(rply, b => new RiskListRplyMsg(ref b)).GetFirstRiskItem().m_nOpenOrderLmt);
         }
 
         [Fact]

@@ -155,7 +155,12 @@ namespace PelveDex.Tests
             Assert.Equal(("ST1", 5, true, 250000.5, "Pat Doe"), (back.m_strStation, back.m_nFeatures, back.m_bChart, back.m_nEqDollarLmt, back.m_strName));
             Assert.Equal(new[] { 1 << 27, 3 }, back.m_QuoteEntitlements);
             back._quoteEntitlements = new[] { 0, 1 << 8 };
+            back.m_chLiteMode = (sbyte)'L';
             Assert.EndsWith("~123=0,256~", Encode(back));
+            BaseMsg again = RoundTrip(back);
+            StationConfigMsg lite = new StationConfigMsg(ref again);
+            lite.ElledorDecode();
+            Assert.Equal((sbyte)'L', lite.m_chLiteMode);
         }
     }
 }
