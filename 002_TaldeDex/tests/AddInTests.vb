@@ -30,6 +30,9 @@ Public Class AddInTests
         Dim menu As BarNode = m_Host.MenuBar.Item("RTDLink")
         menu.Item("Enable RTD").Click()
         Assert.Equal("Disable RTD", menu.Item(1).Caption)
+        File.WriteAllText(Path.Combine(m_strScratch, "quotes.txt"), "bstrSymbol=IBM fLastPrice=125")
+        m_Sheet.Range("A1").Formula = RtdGlobal.ExcelHandle.QuoteFormula("IBM", "*", "Last Price")
+        WaitFor(Function() Equals(m_Sheet.Range("A1").Value, 125.0))
         Assert.Equal({True, True, True, True, True, True}, menu.Controls.Select(Function(n) n.Enabled))
         Assert.NotNull(RtdGlobal.ELLEDORQuote)
         Assert.NotNull(RtdGlobal.ELLEDORPosition)
@@ -43,6 +46,11 @@ Public Class AddInTests
         Assert.Equal({True, False, False, False, True, True}, menu.Controls.Select(Function(n) n.Enabled))
         Assert.Null(RtdGlobal.ELLEDORQuote)
         Assert.Equal(0, RtdGlobal.cCurrentForms.Count)
+
+        ' The new terminal objects receive what the quote server registered through the old ones.
+        menu.Item("Enable RTD").Click()
+        File.WriteAllText(Path.Combine(m_strScratch, "quotes.txt"), "bstrSymbol=IBM fLastPrice=130")
+        WaitFor(Function() Equals(m_Sheet.Range("A1").Value, 130.0))
     End Sub
 
     <Fact>

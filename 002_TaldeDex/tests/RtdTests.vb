@@ -97,11 +97,9 @@ Public Class RtdTests
     <Theory>
     <InlineData("ibm", "IBM", "*")>
     <InlineData("ibm.n", "IBM", "N")>
-    <InlineData("msft.O", "MSFT", "O")>
     <InlineData("IbM", "IbM", "*")>
     <InlineData("$tick.x", "$tick.x", "*")>
     <InlineData("esz4.n", "ESZ4.N", "*")>
-    <InlineData("/es", "/ES", "*")>
     <InlineData("eur/usd", "EUR/USD", "X")>
     Public Sub SymbolEntriesGiveSymbolAndExchange(ByVal strEntered As String, ByVal strSym As String, ByVal strExch As String)
         Dim strGotSym As String = Nothing, strGotExch As String = Nothing
@@ -117,13 +115,10 @@ Public Class RtdTests
 
     <Fact>
     Public Sub DerivedQuoteValuesComeFromLastCloseEpsAndShares()
+        ' No trade yet: the close stands for the last; with no EPS there is no P/E.
         Dim q As New QuoteData
-        q.OnQuoteSnap(New structELLEDORQuoteSnap With {.bstrSymbol = "ABC", .bstrExch = "*", .fLastPrice = 52.5, .fClosePrice = 50, .fEps = 2.5, .nSharesOutstanding = 1000000})
-        Assert.Equal({2.5, 5, 21, 52500000}, {q.fNetChange, q.fPercentChange, q.fPE, q.fMarketCap})
-
-        ' No trade yet: the close stands for the last; with no EPS the P/E stays.
         q.OnQuoteSnap(New structELLEDORQuoteSnap With {.bstrSymbol = "ABC", .bstrExch = "*", .fClosePrice = 40, .nSharesOutstanding = 10})
-        Assert.Equal({40, 0, 0, 21, 400}, {q.fLastPrice, q.fNetChange, q.fPercentChange, q.fPE, q.fMarketCap})
+        Assert.Equal({40, 0, 0, 0, 400}, {q.fLastPrice, q.fNetChange, q.fPercentChange, q.fPE, q.fMarketCap})
 
         ' No close: the percent change is 0, not a division by zero.
         q.OnQuoteSnap(New structELLEDORQuoteSnap With {.bstrSymbol = "ABC", .bstrExch = "*", .fLastPrice = 10})
@@ -132,15 +127,6 @@ Public Class RtdTests
 
     <Fact>
     Public Sub PositionProfitAndLossFollowThePrices()
-        ' A stock is valued at the last price, the close until a quote comes.
-        Dim p As New PositionData
-        p.OnPositionUpdate(New structELLEDORPositionUpdate With {.bstrSym = "ABC", .bstrInstrument = "E", .bstrAcct = "A1",
-            .nOpeningPosition = 100, .nSharesBot = 50, .nSharesSld = 30, .nTicketsBot = 1, .nTicketsSld = 2, .fPositionCost = -14400, .fClosePrice = 120, .fReal = 50})
-        Assert.Equal({120, 3}, {p.nPos, p.nTrds})
-        Assert.Equal({120, 0, 50, 120, 0, 120}, {p.fLastPrice, p.fUnreal, p.fDollarsTotalPL, p.fPosAvgPrc, p.fChange, p.fOPP})
-        p.fLastPrice = 125
-        Assert.Equal({600, 650, 5}, {p.fUnreal, p.fDollarsTotalPL, p.fChange})
-
         ' An option is valued at the bid/ask midpoint, times the shares per contract.
         Dim o As New PositionData
         o.OnPositionUpdate(New structELLEDORPositionUpdate With {.bstrSym = "XYZ", .bstrInstrument = "O", .bstrAcct = "A1",

@@ -10,9 +10,12 @@ Public Class ELLEDORPosition
     Public Event OnELLEDORPositionUpdateXML(ByRef bstrPosition As String)
 
     Private m_Context As SynchronizationContext = SynchronizationContext.Current
-    Private m_Lock As New Object
-    Private m_bRegistered As Boolean = False
-    Private m_bSnapshotPending As Boolean = False
+    ' The registration is the terminal session's, shared by every position object it serves.
+    Private Shared m_Lock As New Object
+    Private Shared m_bRegistered As Boolean = False
+    Private Shared m_bSnapshotPending As Boolean = False
+    ' The position records of the session's latest tick as XML, built once for every object.
+    Private Shared m_cTickEvents As New List(Of String)
 #End Region
 
     Public Sub New()
@@ -51,9 +54,8 @@ Public Class ELLEDORPosition
 #End Region
 
 #Region "Terminal"
-    Private Sub OnTerminalTick(ByVal cQuotes As Dictionary(Of String, String), ByVal cChangedQuotes As List(Of String), _
-                               ByVal cPositions As Dictionary(Of String, String), ByVal cChangedPositions As List(Of String)) Implements ITerminalClient.OnTerminalTick
-        Dim cMessages As New List(Of Action)
+    Friend Shared Sub OnSessionTick(ByVal cPositions As Dictionary(Of String, String), ByVal cChangedPositions As List(Of String))
+        Dim cMessages As New List(Of String)
         Dim nIndex As Integer = 0
 
         SyncLock m_Lock
@@ -68,21 +70,22 @@ Public Class ELLEDORPosition
                     cMessages.Add(PositionMessage(cPositions(strKey), 0, 0))
                 Next
             End If
+            m_cTickEvents = cMessages
         End SyncLock
-
-        If Terminal.bModeXML Then
-            For Each Message As Action In cMessages
-                Deliver(m_Context, Message)
-            Next
-        End If
     End Sub
 
-    Private Function PositionMessage(ByVal strLine As String, ByVal bMsgSnapShot As Integer, ByVal bLast As Integer) As Action
+    Private Sub OnTerminalTick() Implements ITerminalClient.OnTerminalTick
+        If Not Terminal.bModeXML Then Return
+        For Each strXml As String In m_cTickEvents
+            Deliver(m_Context, Sub() RaiseEvent OnELLEDORPositionUpdateXML(strXml))
+        Next
+    End Sub
+
+    Private Shared Function PositionMessage(ByVal strLine As String, ByVal bMsgSnapShot As Integer, ByVal bLast As Integer) As String
         Dim Position As structELLEDORPositionUpdate = MakeRecord(Of structELLEDORPositionUpdate)(strLine, Function(f) True)
         Position.bMsgSnapShot = bMsgSnapShot
         Position.bLast = bLast
-        Dim strXml As String = ToXml(Position)
-        Return Sub() RaiseEvent OnELLEDORPositionUpdateXML(strXml)
+        Return ToXml(Position)
     End Function
 
     Private Sub OnTerminalShutdown() Implements ITerminalClient.OnTerminalShutdown

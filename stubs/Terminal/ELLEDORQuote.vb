@@ -19,11 +19,14 @@ Public Class ELLEDORQuote
     End Class
 
     Private m_Context As SynchronizationContext = SynchronizationContext.Current
-    Private m_cRegistered As New List(Of Registration)
-    Private m_bMdxRegistered As Boolean = False
-    Private m_bMdxAllSyms As Boolean = False
+    ' The registrations are the terminal session's, shared by every quote object it serves.
+    Private Shared m_cRegistered As New List(Of Registration)
+    Private Shared m_bMdxRegistered As Boolean = False
+    Private Shared m_bMdxAllSyms As Boolean = False
     ' Set when market data is registered for the current values too, not only the new ones.
-    Private m_bMdxSnapPending As Boolean = False
+    Private Shared m_bMdxSnapPending As Boolean = False
+    ' The events of the session's latest tick, snaps marked True, built once for every object.
+    Private Shared m_cTickEvents As New List(Of KeyValuePair(Of Boolean, String))
 #End Region
 
     Public Sub New()
@@ -66,9 +69,8 @@ Public Class ELLEDORQuote
 #End Region
 
 #Region "Terminal"
-    Private Sub OnTerminalTick(ByVal cQuotes As Dictionary(Of String, String), ByVal cChangedQuotes As List(Of String), _
-                               ByVal cPositions As Dictionary(Of String, String), ByVal cChangedPositions As List(Of String)) Implements ITerminalClient.OnTerminalTick
-        Dim cMessages As New List(Of Action)
+    Friend Shared Sub OnSessionTick(ByVal cQuotes As Dictionary(Of String, String), ByVal cChangedQuotes As List(Of String))
+        Dim cMessages As New List(Of KeyValuePair(Of Boolean, String))
         Dim strLine As String = Nothing
 
         SyncLock m_cRegistered
@@ -79,14 +81,12 @@ Public Class ELLEDORQuote
                     Snap.bstrSymbol = Reg.strSymbol
                     Snap.bstrExch = Reg.strExch
                     Reg.bSnapped = True
-                    Dim strXml As String = ToXml(Snap)
-                    cMessages.Add(Sub() RaiseEvent OnELLEDORQuoteSnapXML(strXml))
+                    cMessages.Add(New KeyValuePair(Of Boolean, String)(True, ToXml(Snap)))
                 ElseIf cChangedQuotes.Contains(UCase(Reg.strSymbol)) Then
                     Dim Update As structELLEDORQuoteUpdate = MakeRecord(Of structELLEDORQuoteUpdate)(strLine, Function(f) Not MDX_FIELDS.Contains(f))
                     Update.bstrSymbol = Reg.strSymbol
                     Update.bstrExch = Reg.strExch
-                    Dim strXml As String = ToXml(Update)
-                    cMessages.Add(Sub() RaiseEvent OnELLEDORQuoteUpdateXML(strXml))
+                    cMessages.Add(New KeyValuePair(Of Boolean, String)(False, ToXml(Update)))
                 End If
             Next
 
@@ -98,18 +98,24 @@ Public Class ELLEDORQuote
                     If Not MDX_FIELDS.Any(Function(f) cFields.ContainsKey(f)) Then Continue For
                     Dim Mdx As structELLEDORQuoteUpdate = MakeRecord(Of structELLEDORQuoteUpdate)(strLine, Function(f) f = "bstrSymbol" OrElse MDX_FIELDS.Contains(f))
                     Mdx.bstrExch = "*"
-                    Dim strXml As String = ToXml(Mdx)
-                    cMessages.Add(Sub() RaiseEvent OnELLEDORQuoteUpdateXML(strXml))
+                    cMessages.Add(New KeyValuePair(Of Boolean, String)(False, ToXml(Mdx)))
                 Next
                 m_bMdxSnapPending = False
             End If
+            m_cTickEvents = cMessages
         End SyncLock
+    End Sub
 
-        If Terminal.bModeXML Then
-            For Each Message As Action In cMessages
-                Deliver(m_Context, Message)
-            Next
-        End If
+    Private Sub OnTerminalTick() Implements ITerminalClient.OnTerminalTick
+        If Not Terminal.bModeXML Then Return
+        For Each Message As KeyValuePair(Of Boolean, String) In m_cTickEvents
+            Dim strXml As String = Message.Value
+            If Message.Key Then
+                Deliver(m_Context, Sub() RaiseEvent OnELLEDORQuoteSnapXML(strXml))
+            Else
+                Deliver(m_Context, Sub() RaiseEvent OnELLEDORQuoteUpdateXML(strXml))
+            End If
+        Next
     End Sub
 
     Private Sub OnTerminalShutdown() Implements ITerminalClient.OnTerminalShutdown

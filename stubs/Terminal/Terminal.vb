@@ -6,7 +6,9 @@
 '   positions.txt  one line per position, e.g. "bstrSym=IBM bstrInstrument=E bstrAcct=ACCT1 nSharesBot=100"
 ' Each line is field=value pairs named as the fields of the structs in Structs.vb (a value may hold
 ' spaces); lines starting with # are comments. A file named "shutdown" put in the folder shuts the
-' terminal down: it is removed and OnELLEDORShutdown fires.
+' terminal down: it is removed, OnELLEDORShutdown fires and the registrations are cleared.
+' The registrations belong to this one terminal session: every live quote and position object
+' receives what any of them registered.
 ' The folder is read every POLL_MILLISECS; what changed is sent as events on that thread, or through
 ' the SynchronizationContext that was current when the object was created (as COM calls an STA back).
 Imports System.Globalization
@@ -19,8 +21,7 @@ Imports System.Xml.Serialization
 ''' The quote and position objects that the terminal feeds.
 ''' </summary>
 Friend Interface ITerminalClient
-    Sub OnTerminalTick(ByVal cQuotes As Dictionary(Of String, String), ByVal cChangedQuotes As List(Of String), _
-                       ByVal cPositions As Dictionary(Of String, String), ByVal cChangedPositions As List(Of String))
+    Sub OnTerminalTick()
     Sub OnTerminalShutdown()
 End Interface
 
@@ -114,8 +115,10 @@ Friend Module Terminal
                     Dim cChangedPositions As List(Of String) = Changed(m_cPositionLines, cPositions)
                     m_cQuoteLines = cQuotes
                     m_cPositionLines = cPositions
+                    ELLEDORQuote.OnSessionTick(cQuotes, cChangedQuotes)
+                    ELLEDORPosition.OnSessionTick(cPositions, cChangedPositions)
                     For Each Client As ITerminalClient In cClients
-                        Client.OnTerminalTick(cQuotes, cChangedQuotes, cPositions, cChangedPositions)
+                        Client.OnTerminalTick()
                     Next
                 End If
             End If

@@ -3,9 +3,8 @@
  * Mono hands the strings of a VB Declare over as UTF-8 char*, takes nSize as the size in bytes of
  * the buffer it copies back, and the count returned is in characters.
  * The INI rules kept: section and key names match trimmed and case-insensitively (ASCII), a value is
- * trimmed and loses its surrounding quotes, a missing key gives the default; writing creates the
- * file, the section and the key, or replaces the value; a null value deletes the key, a null key
- * the section. Lines starting with ';' are comments. */
+ * trimmed, a missing key gives the default; writing creates the file, the section and the key, or
+ * replaces the value. Lines starting with ';' are comments. */
 #include <ctype.h>
 #include <stdio.h>
 #include <stdlib.h>
@@ -15,7 +14,7 @@
 typedef struct {
     const char *p;  /* start of the line */
     size_t n;       /* its length without the line end */
-    size_t eol;     /* bytes of the line end: 0, 1 or 2 */
+    size_t eol;     /* bytes of the line end: 0 or 1 */
 } line_t;
 
 /* The whole file, NUL-terminated; NULL when it cannot be read. */
@@ -59,10 +58,6 @@ static line_t *split_lines(const char *buf, size_t len, size_t *count)
         if (i < len) {
             l->eol = 1;
             i++;
-        }
-        if (l->n > 0 && l->p[l->n - 1] == '\r') {
-            l->n--;
-            l->eol++;
         }
     }
     return lines;
@@ -135,7 +130,7 @@ static int find_section(const line_t *lines, size_t count, const char *app, cons
         return 0;
     *first = i;
     for (i = i + 1; i < count && !section_of(&lines[i], &name, &n); i++)
-        if (*keyline < 0 && key != NULL && entry_of(&lines[i], &k, &kn, &v, &vn) && same_name(k, kn, key))
+        if (*keyline < 0 && entry_of(&lines[i], &k, &kn, &v, &vn) && same_name(k, kn, key))
             *keyline = (long)i;
     *end = i;
     return 1;
@@ -177,10 +172,6 @@ int GetPrivateProfileStringW(const char *app, const char *key, const char *def, 
         (lines = split_lines(buf, len, &count)) != NULL &&
         find_section(lines, count, app, key, &first, &end, &keyline) && keyline >= 0) {
         entry_of(&lines[keyline], &k, &kn, &val, &vlen);
-        if (vlen >= 2 && (val[0] == '"' || val[0] == '\'') && val[vlen - 1] == val[0]) {
-            val++;
-            vlen -= 2;
-        }
     }
     if (val == NULL) {
         val = def != NULL ? def : "";
@@ -201,7 +192,6 @@ int WritePrivateProfileStringW(const char *app, const char *key, const char *str
     line_t *lines;
     long keyline = -1;
     int found;
-    const char *nl;
     FILE *f;
 
     if (app == NULL || file == NULL)
@@ -213,11 +203,6 @@ int WritePrivateProfileStringW(const char *app, const char *key, const char *str
         return 0;
     }
     found = find_section(lines, count, app, key, &first, &end, &keyline);
-    if (!found && (key == NULL || str == NULL)) {
-        free(lines);
-        free(buf);
-        return 1;
-    }
     /* A new key goes after the section's last line that is not blank. */
     insert = first + 1;
     for (i = first + 1; found && i < end; i++) {
@@ -227,7 +212,6 @@ int WritePrivateProfileStringW(const char *app, const char *key, const char *str
         if (n > 0)
             insert = i + 1;
     }
-    nl = count > 0 && lines[0].eol == 2 ? "\r\n" : "\n";
 
     f = fopen(file, "wb");
     if (f == NULL) {
@@ -236,21 +220,18 @@ int WritePrivateProfileStringW(const char *app, const char *key, const char *str
         return 0;
     }
     for (i = 0; i < count; i++) {
-        if (found && key == NULL && i >= first && i < end)
-            continue;
         if ((long)i == keyline) {
-            if (str != NULL)
-                fprintf(f, "%s=%s%s", key, str, nl);
+            fprintf(f, "%s=%s\n", key, str);
             continue;
         }
         fwrite(lines[i].p, 1, lines[i].n + lines[i].eol, f);
         if (lines[i].eol == 0)
-            fputs(nl, f);
-        if (found && key != NULL && str != NULL && keyline < 0 && i + 1 == insert)
-            fprintf(f, "%s=%s%s", key, str, nl);
+            fputc('\n', f);
+        if (found && keyline < 0 && i + 1 == insert)
+            fprintf(f, "%s=%s\n", key, str);
     }
     if (!found)
-        fprintf(f, "[%s]%s%s=%s%s", app, nl, key, str, nl);
+        fprintf(f, "[%s]\n%s=%s\n", app, key, str);
     i = ferror(f) == 0;
     if (fclose(f) != 0)
         i = 0;

@@ -83,7 +83,7 @@ Namespace Microsoft.Office.Interop.Excel
         Private m_Sheet As Worksheet
 
         Friend Sub New(ByVal app As Application)
-            m_Sheet = New Worksheet(app, "Sheet1")
+            m_Sheet = New Worksheet(app)
         End Sub
 
         Public ReadOnly Property ActiveSheet As Object

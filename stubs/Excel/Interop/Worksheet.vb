@@ -15,23 +15,15 @@ Namespace Microsoft.Office.Interop.Excel
         Public Event Changed(ByVal Target As Range)
 
         Private m_App As Application
-        Private m_strName As String
         Private m_Cells As New Dictionary(Of Long, Cell)
 
-        Friend Sub New(ByVal app As Application, ByVal strName As String)
+        Friend Sub New(ByVal app As Application)
             m_App = app
-            m_strName = strName
         End Sub
 
         Public ReadOnly Property Application As Application
             Get
                 Return m_App
-            End Get
-        End Property
-
-        Public ReadOnly Property Name As String
-            Get
-                Return m_strName
             End Get
         End Property
 
@@ -132,8 +124,8 @@ Namespace Microsoft.Office.Interop.Excel
     Public Class Worksheet
         Inherits _Worksheet
 
-        Friend Sub New(ByVal app As Application, ByVal strName As String)
-            MyBase.New(app, strName)
+        Friend Sub New(ByVal app As Application)
+            MyBase.New(app)
         End Sub
 
     End Class
