@@ -75,7 +75,6 @@ Public Class ELLEDORPosition
     End Sub
 
     Private Sub OnTerminalTick() Implements ITerminalClient.OnTerminalTick
-        If Not Terminal.bModeXML Then Return
         For Each strXml As String In m_cTickEvents
             Deliver(m_Context, Sub() RaiseEvent OnELLEDORPositionUpdateXML(strXml))
         Next

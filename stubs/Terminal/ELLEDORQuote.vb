@@ -107,7 +107,6 @@ Public Class ELLEDORQuote
     End Sub
 
     Private Sub OnTerminalTick() Implements ITerminalClient.OnTerminalTick
-        If Not Terminal.bModeXML Then Return
         For Each Message As KeyValuePair(Of Boolean, String) In m_cTickEvents
             Dim strXml As String = Message.Value
             If Message.Key Then

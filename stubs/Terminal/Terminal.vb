@@ -117,9 +117,11 @@ Friend Module Terminal
                     m_cPositionLines = cPositions
                     ELLEDORQuote.OnSessionTick(cQuotes, cChangedQuotes)
                     ELLEDORPosition.OnSessionTick(cPositions, cChangedPositions)
-                    For Each Client As ITerminalClient In cClients
-                        Client.OnTerminalTick()
-                    Next
+                    If bModeXML Then
+                        For Each Client As ITerminalClient In cClients
+                            Client.OnTerminalTick()
+                        Next
+                    End If
                 End If
             End If
         Catch ex As IOException
