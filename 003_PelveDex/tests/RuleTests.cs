@@ -158,19 +158,35 @@ namespace PelveDex.Tests
             again.Detach();
             Assert.True(again.m_pMsg == pOwn);
 
-            // LogoutMsg's own Detach, for a wrapper made to borrow
+            // LogoutMsg's, LoginMsg's and OrderListRplyMsg's own Detach, for a wrapper made to borrow
             BaseMsg rcvdLogout = Receive(Frame(MsgTypesNet.typeLogoutMsg, ROUTING + "20=TRADER1~"));
             LogoutMsg logout = new LogoutMsg(ref rcvdLogout);
-            logout.m_usFlag |= ElledorMessage.FLAG_NO_DELETE;
-            logout.Detach();
-            Assert.True(logout.m_pMsg != rcvdLogout.m_pMsg);
-            Assert.Equal(0, logout.m_usFlag & ElledorMessage.FLAG_NO_DELETE);
-            rcvdLogout.m_usFlag = 0;
-            rcvdLogout.Dispose();
-            logout.ElledorDecode();
+            DetachBorrowed(logout, rcvdLogout);
             Assert.Equal("TRADER1", logout.m_strStation);
-            logout.Dispose();
-            Assert.True(logout.isNull());
+            BaseMsg rcvdLogin = Receive(Frame(MsgTypesNet.typeLoginMsg, ROUTING + "140=TRADER1~"));
+            LoginMsg login = new LoginMsg(ref rcvdLogin);
+            DetachBorrowed(login, rcvdLogin);
+            Assert.Equal("TRADER1", login.m_strPid);
+            BaseMsg rcvdOrders = Receive(Frame(MsgTypesNet.typeOrderListRplyMsg, ROUTING + "20=ST1~500=1~501=CL1~"));
+            OrderListRplyMsg orders = new OrderListRplyMsg(ref rcvdOrders);
+            DetachBorrowed(orders, rcvdOrders);
+            Assert.Equal(("ST1", "CL1"), (orders.m_strStation, orders.GetFirstOrderUpdateItem().m_strClOrdId));
+            orders.Dispose();
+            Assert.True(orders.isNull());
+        }
+
+        /// <summary>
+        /// Detaches a wrapper that borrows rcvd's record, frees that record and decodes the copy.
+        /// </summary>
+        static void DetachBorrowed(BaseMsg msg, BaseMsg rcvd)
+        {
+            msg.m_usFlag |= ElledorMessage.FLAG_NO_DELETE;
+            msg.Detach();
+            Assert.True(msg.m_pMsg != rcvd.m_pMsg);
+            Assert.Equal(0, msg.m_usFlag & ElledorMessage.FLAG_NO_DELETE);
+            rcvd.m_usFlag = 0;
+            rcvd.Dispose();
+            msg.ElledorDecode();
         }
 
         [Fact]
