@@ -21,6 +21,11 @@ Public Class AddInTests
         Assert.Equal({"Enable RTD", "Quote Server...", "Position Server...", "Drag 'n Drop...", "Settings...", "About"}, menu.Controls.Select(Function(n) n.Caption))
         Assert.Equal({True, False, False, False, True, True}, menu.Controls.Select(Function(n) n.Enabled))
 
+        ' A menu left on the bar under the previous caption (as after a crash) is replaced.
+        RtdGlobal.SaveINISettings()
+        Assert.True(Task.Run(Sub() m_Host.Start("TaldeDex.Connect")).Wait(10000))
+        Assert.Single(m_Host.MenuBar.Controls, Function(n) n.Caption = "RTDLink")
+
         m_Host.Shutdown()
         Assert.Null(m_Host.MenuBar.Item("RTDLink"))
     End Sub

@@ -22,7 +22,10 @@ Public Class DialogTests
 
     Public Sub New()
         MyBase.New("", POSITIONS)
-        Thread.CurrentThread.CurrentCulture = CultureInfo.InvariantCulture
+        ' A regional setting whose list separator is a semicolon.
+        Dim culture As CultureInfo = CType(CultureInfo.InvariantCulture.Clone(), CultureInfo)
+        culture.TextInfo.ListSeparator = ";"
+        Thread.CurrentThread.CurrentCulture = culture
     End Sub
 
 #Region "What the user does"

@@ -56,6 +56,12 @@ Public Class RtdTests
         Dim nItems As Integer = RtdGlobal.cQuoteItems.Count
         m_Sheet.Range("E1").Formula = ""
         Assert.Equal(nItems - 1, RtdGlobal.cQuoteItems.Count)
+
+        ' A server left with no cell is terminated; started again, it registers its symbols anew.
+        m_Sheet.Range("A1:D2").Formula = ""
+        m_Sheet.Range("A1").Formula = RtdGlobal.ExcelHandle.QuoteFormula("IBM", "*", "Last Price")
+        File.WriteAllText(Path.Combine(m_strScratch, "quotes.txt"), IBM.Replace("fLastPrice=121.5", "fLastPrice=130") & vbLf & OTHERS)
+        WaitFor("A1", 130)
     End Sub
 
     <Fact>
@@ -81,6 +87,11 @@ Public Class RtdTests
         File.AppendAllText(Path.Combine(m_strScratch, "positions.txt"), " nSharesSld=40 nSharesSldLong=40")
         WaitFor(Function() Equals(Cell("A1"), 60) AndAlso Equals(Cell("H1"), 40))
         WaitFor("B1", 60 * 126 - 12000)
+
+        m_Sheet.Range("A1:H1").Formula = ""
+        m_Sheet.Range("A1").Formula = RtdGlobal.ExcelHandle.PositionFormula("IBM", "*", "ACCT1", "Pos")
+        File.WriteAllText(Path.Combine(m_strScratch, "positions.txt"), "bstrSym=IBM bstrInstrument=E bstrAcct=ACCT1 nOpeningPosition=100 nSharesSld=70")
+        WaitFor(Function() Equals(Cell("A1"), 30))
     End Sub
 
     <Fact>

@@ -37,10 +37,12 @@ Public Class Connect
         LoadINISettings()
         Dim objRTDMenu As Microsoft.Office.Core.CommandBarControl
         ' Removes every menu still showing under the previous caption before the new one is added,
-        ' so duplicates do not pile up.
+        ' so duplicates do not pile up. The lookup fails once none is left, and the skipped
+        ' assignment leaves objRTDMenu Nothing, which ends the loop.
         objRTDMenu = ExcelHandle.ExcelApp.CommandBars.Item("Worksheet Menu Bar").Controls(strPrevMenuTitle)
         Do Until IsNothing(objRTDMenu)
             objRTDMenu.Delete()
+            objRTDMenu = Nothing
             objRTDMenu = ExcelHandle.ExcelApp.CommandBars.Item("Worksheet Menu Bar").Controls(strPrevMenuTitle)
         Loop
 

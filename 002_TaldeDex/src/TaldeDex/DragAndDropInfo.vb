@@ -26,7 +26,8 @@ Public Class DragAndDropInfo
     ''' <summary>
     ''' Parses pairs of the form "tag=value" separated by "~". For example, "1=IBM~3=ACC1" adds IBM
     ''' to the symbol list and ACC1 to the account list. Values are trimmed. Results are appended,
-    ''' including duplicates, so call Clear first to start fresh.
+    ''' including duplicates, so call Clear first to start fresh. Returns True once the string is
+    ''' parsed.
     ''' </summary>
     Function DecodeFixString(ByVal strFix As String) As Boolean
         Dim iTag As Integer = 0
@@ -52,6 +53,7 @@ Public Class DragAndDropInfo
 
         Next
 
+        Return True
     End Function
 
 End Class

@@ -658,12 +658,12 @@ Public Class ExcelHandleClass
 
     Function QuoteFormula(ByVal strFormattedSym As String, ByVal strFormattedExch As String, ByVal strType As String) As String
         Dim strSeparator As String
-        ' The separator is taken from the current culture's list separator, followed by a space,
-        ' so it changes with the regional setting.
-        strSeparator = System.Threading.Thread.CurrentThread.CurrentCulture.TextInfo.ListSeparator & " "
+        ' Formula takes the English syntax, so the separator is a comma, followed by a space,
+        ' whatever the regional list separator is.
+        strSeparator = ", "
 
-        ' The two separators in a row leave RTD's server argument empty. Example: with a comma
-        ' list separator this builds =RTD("Quote.Server", , "IBM", "*", "fLastPrice").
+        ' The two separators in a row leave RTD's server argument empty. Example: this builds
+        ' =RTD("Quote.Server", , "IBM", "*", "fLastPrice").
         QuoteFormula = "=RTD(""Quote.Server""" + strSeparator + strSeparator + _
             """" + strFormattedSym + """" + _
             strSeparator + _
@@ -674,7 +674,7 @@ Public Class ExcelHandleClass
 
     Function PositionFormula(ByVal strSymbol As String, ByVal strInst As String, ByVal strAccount As String, ByVal strType As String) As String
         Dim strSeparator As String
-        strSeparator = System.Threading.Thread.CurrentThread.CurrentCulture.TextInfo.ListSeparator & " "
+        strSeparator = ", "
         ' The position server receives "E" for stocks. The drag and drop path passes "E" directly.
         If strInst = "*" Then
             strInst = "E"
@@ -775,8 +775,8 @@ Public Class ExcelHandleClass
     Private Sub m_ExcelApp_SheetActivate(ByVal Sheet As Object) _
     Handles m_ExcelApp.SheetActivate
         ' Every paste routine writes to Worksheet, so this keeps it pointing at the sheet the user
-        ' is on.
-        m_Worksheet = Sheet
+        ' is on. A chart sheet is no worksheet and leaves it on the last one.
+        If TypeOf Sheet Is Microsoft.Office.Interop.Excel.Worksheet Then m_Worksheet = Sheet
     End Sub
 
     Private Sub m_ExcelApp_SheetSelectionChange(ByVal Sh As Object, ByVal Target As Microsoft.Office.Interop.Excel.Range) _
@@ -811,8 +811,9 @@ Public Class ExcelHandleClass
         Dim ddInfo As New DragAndDropInfo()
         ' Every edit on any sheet is decoded as a drag and drop string. Symbols without accounts
         ' become quote rows, symbols with accounts become position rows, and anything else is left
-        ' as is. The cell writes below raise SheetChange again and are decoded in turn.
-        ddInfo.DecodeFixString(CStr(Target.Text))
+        ' as is. The cell writes below raise SheetChange again and are decoded in turn. Cells of
+        ' differing contents have no common text (Null), which decodes as empty.
+        ddInfo.DecodeFixString(If(IsDBNull(Target.Text), "", CStr(Target.Text)))
 
         If ddInfo.m_listSymb.Count > 0 AndAlso ddInfo.m_listAcct.Count = 0 Then
 

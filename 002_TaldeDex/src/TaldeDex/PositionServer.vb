@@ -70,7 +70,7 @@ Public Class PositionServerClass : Implements Microsoft.Office.Interop.Excel.IRt
 
             End If
 
-            ' Positions are registered for only once per process.
+            ' Positions are registered for once, until ServerTerminate deregisters them.
             If bRegisteredForPositions = False Then
                 ELLEDORPosition.RegisterForPositions()
                 bRegisteredForPositions = True
@@ -185,6 +185,11 @@ Public Class PositionServerClass : Implements Microsoft.Office.Interop.Excel.IRt
 
     Public Sub ServerTerminate() Implements Microsoft.Office.Interop.Excel.IRtdServer.ServerTerminate
         m_ExcelRTDUpdate = Nothing
+        ' Positions are deregistered below, so a server started again, or a position link paste,
+        ' registers anew and builds the map from a new snapshot.
+        bRegisteredForPositions = False
+        cPositionMap = New Collection
+        ExcelHandle.bGotAllPositions = False
         ELLEDORPosition.DeRegisterPositions()
     End Sub
 

@@ -339,6 +339,9 @@ Public Class QuoteServerClass
         End If
         m_Timer = Nothing
 
+        ' The quotes are deregistered below, so a server started again registers each symbol anew.
+        RtdGlobal.cQuotes = New Collection
+        RtdGlobal.cRequestedSnap = New Collection
         RtdGlobal.ELLEDORQuote.DeRegisterAllQuotes()
     End Sub
 

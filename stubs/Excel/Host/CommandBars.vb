@@ -115,7 +115,10 @@ Namespace ExcelStandIn
         Friend Function Dispatch(ByVal method As MethodInfo, ByVal args() As Object) As Object
             Select Case method.Name
                 Case "get_Item"
-                    Return Item(args(0))
+                    ' Excel raises an error for a control it does not hold.
+                    Dim node As BarNode = Item(args(0))
+                    If node Is Nothing Then Throw New ArgumentException("Invalid index")
+                    Return node
                 Case "get_Controls"
                     Return Me
                 Case "Add"

@@ -1,10 +1,12 @@
 ' Stand-in for Excel's RTD engine: a cell whose formula is =RTD("ProgId", , "topic", ...) (the
-' arguments split by the current culture's list separator) gets its value from the RTD server of
-' that ProgId. The server is created once through Application.ProgIdFactory and started with its
-' own callback; cells with the same topics share one topic ID. UpdateNotify (from any thread) has
-' RefreshData called through the SynchronizationContext current when the first server started (the
-' window's thread), else on the notifying thread; its values go into the topics' cells.
-' A cell's topic is disconnected when its formula changes; CloseRtdServers terminates the servers.
+' arguments split by commas, as Formula takes them in any regional setting) gets its value from
+' the RTD server of that ProgId. The server is created through Application.ProgIdFactory when a
+' formula first names it and started with its own callback; cells with the same topics share one
+' topic ID. UpdateNotify (from any thread) has RefreshData called through the
+' SynchronizationContext current when the first server started (the window's thread), else on the
+' notifying thread; its values go into the topics' cells.
+' A cell's topic is disconnected when its formula changes, and a server left with no topic is
+' terminated (the next formula starts it anew); CloseRtdServers terminates the servers.
 Imports System.Text
 Imports System.Threading
 
@@ -104,12 +106,7 @@ Namespace Microsoft.Office.Interop.Excel
         Public Sub TerminateAll()
             SyncLock m_Lock
                 For Each Link As ServerLink In m_cServers.Values
-                    Try
-                        Link.Server.ServerTerminate()
-                    Catch ex As Exception
-                        Report("ServerTerminate", ex)
-                    End Try
-                    Link.Server = Nothing
+                    Terminate(Link)
                 Next
                 m_cServers.Clear()
                 m_cTopics.Clear()
@@ -142,6 +139,18 @@ Namespace Microsoft.Office.Interop.Excel
             Catch ex As Exception
                 Report("DisconnectData", ex)
             End Try
+            If m_cTopics.Values.Any(Function(o) o.Link Is t.Link) Then Return
+            m_cServers.Remove(m_cServers.First(Function(kv) kv.Value Is t.Link).Key)
+            Terminate(t.Link)
+        End Sub
+
+        Private Shared Sub Terminate(ByVal Link As ServerLink)
+            Try
+                Link.Server.ServerTerminate()
+            Catch ex As Exception
+                Report("ServerTerminate", ex)
+            End Try
+            Link.Server = Nothing
         End Sub
 
         Private Sub OnUpdateNotify(ByVal Link As ServerLink)
@@ -196,14 +205,14 @@ Namespace Microsoft.Office.Interop.Excel
         End Function
 
         ''' <summary>
-        ''' =RTD("ProgId", "Server", "topic1", ...): the quoted or bare arguments between the list
-        ''' separators; at least one topic.
+        ''' =RTD("ProgId", "Server", "topic1", ...): the quoted or bare arguments between the commas;
+        ''' at least one topic.
         ''' </summary>
         Private Shared Function ParseRtd(ByVal strFormula As String, ByRef strProgId As String, ByRef aTopics As Object()) As Boolean
             strFormula = strFormula.Trim()
             If Not strFormula.StartsWith("=RTD(", StringComparison.OrdinalIgnoreCase) OrElse Not strFormula.EndsWith(")") Then Return False
             Dim strBody As String = strFormula.Substring(5, strFormula.Length - 6)
-            Dim strSep As String = Thread.CurrentThread.CurrentCulture.TextInfo.ListSeparator
+            Dim strSep As String = ","
             Dim cArgs As New List(Of Object)
             Dim sb As New StringBuilder
             Dim bQuoted As Boolean = False
