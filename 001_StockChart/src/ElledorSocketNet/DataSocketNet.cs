@@ -115,22 +115,28 @@ namespace ElledorSocketNet
                     if ((receivedBytes = this.Receive(m_data, m_nBytes, read, SocketFlags.None)) <= 0)
                     {
                         Console.WriteLine("Error receiving data");
-                        continue;
+                        break;
                     }
                 }
                 catch (Exception ex)
                 {
                     Console.WriteLine(ex);
+                    break;
                 }
                 m_nBytes = m_nBytes + receivedBytes;
                 m_data[m_nBytes] = 0;
                 ParseData();
             }
+            // The terminal closed the connection or the receive failed: the loop has ended, and
+            // the error handler is told unless this side is shutting down.
+            if (!m_bShuttingDown)
+                Application.Current.Dispatcher.BeginInvoke(DispatcherPriority.Normal, (Delegate)m_delErrorHandler, "DataSocket: Connection to Front End lost");
         }
 
         /// <summary>
         /// Decodes as many whole messages as the buffer holds, starting at offset 0. A partial
-        /// message is moved to the front and kept until more data arrives.
+        /// message, or what is left from a header it cannot decode on, is moved to the front, and
+        /// the next read appends to it.
         /// </summary>
         protected void ParseData()
         {
@@ -160,12 +166,14 @@ namespace ElledorSocketNet
                             if (!m.Success)
                             {
                                 Application.Current.Dispatcher.Invoke(DispatcherPriority.Normal, (Delegate)m_delErrorHandler, "Msg header decode error");
+                                Array.Copy(m_data, iIndex, m_data, 0, m_nBytes);
                                 return;
                             }
                             baseMsg.m_nMsgBodyLen = Int32.Parse(m.Groups[1].Value);
                             if (baseMsg.m_nMsgBodyLen < 0 || baseMsg.m_nMsgBodyLen > 999999)
                             {
                                 Application.Current.Dispatcher.Invoke(DispatcherPriority.Normal, (Delegate)m_delErrorHandler, "Msg header decode error");
+                                Array.Copy(m_data, iIndex, m_data, 0, m_nBytes);
                                 return;
                             }
                             baseMsg.m_nMsgType =  (MsgTypesNet)Int32.Parse(m.Groups[2].Value);
@@ -188,6 +196,7 @@ namespace ElledorSocketNet
                         break;
                     default:
                         Console.WriteLine("  break: Invalid header value");
+                        Array.Copy(m_data, iIndex, m_data, 0, m_nBytes);
                         return;
                 }
 

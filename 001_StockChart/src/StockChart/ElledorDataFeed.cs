@@ -50,7 +50,7 @@ namespace StockChart
         private IDataFeedClient _client;
         /// <summary>
         /// Set only by a STATION_CONFIG_MSG; IsEntitled reads it, so chart and quote replies that
-        /// arrive before the config message would find it null.
+        /// arrive before the config message are entitled to nothing but code 127.
         /// </summary>
         StationConfigMsg _StationConfig;                    // the one and only instance
         public bool _bActive = true;                         // is the station still running?
@@ -154,11 +154,12 @@ namespace StockChart
                     break;
                 case LinkInfo.LinkActionEnum.BASE_TERMINATING:
                     msg.m_nAction = GM_BASE_TERMINATING;
-                    // Terminating, link group and accept-status messages go out with no value. An
-                    // action not listed here is sent with the default action of a new GeneralMsg.
+                    // Terminating and accept-status messages go out with no value. An action not
+                    // listed here is sent with the default action of a new GeneralMsg.
                     break;
                 case LinkInfo.LinkActionEnum.SEND_LINK_GROUP_REV_B:
                     msg.m_nAction = GM_LINK_GROUP;
+                    msg.m_strValue = "" + li.m_nGroup;
                     break;
                 case LinkInfo.LinkActionEnum.ACCEPT_LINK_STATUS:
                     msg.m_nAction = GM_ACCEPT_LINK_STATUS;
@@ -612,9 +613,10 @@ namespace StockChart
             else if (IsInternationalSym(strSym)                    // tag ends with .XXX-
                     && (len > 5 && strSym[len - 5] == '.'))
             {
-                // Keeps the text before the five-character tail and adds everything from index 3
-                // on, with the exchange taken from the character after the '.'.
-                strSym = strString.Substring(0, len - 5) + strString.Substring(3);
+                // Keeps the text before the five-character tail and adds its last three
+                // characters, with the exchange taken from the character after the '.', e.g.
+                // "AAPL.X.DE" gives "AAPL.DE" and "X".
+                strSym = strString.Substring(0, len - 5) + strString.Substring(len - 3);
                 strExch = "" + strString[len - 4];
                 return true;
             }
@@ -640,7 +642,7 @@ namespace StockChart
         {
             if (nEntitlement == 127)
                 return true;
-            if (nEntitlement < 0 || nEntitlement / 32 >= _StationConfig.m_QuoteEntitlements.Length)
+            if (_StationConfig == null || nEntitlement < 0 || nEntitlement / 32 >= _StationConfig.m_QuoteEntitlements.Length)
                 return false;
             bool bVendor = (nEntitlement == 50 && (_StationConfig.m_QuoteEntitlements[0] & (1 << 27)) != 0);
             return (nEntitlement == 127 || ((_StationConfig.m_QuoteEntitlements[nEntitlement / 32] & (1 << (nEntitlement % 32))) != 0) || bVendor);
