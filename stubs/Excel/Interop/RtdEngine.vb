@@ -212,7 +212,6 @@ Namespace Microsoft.Office.Interop.Excel
             strFormula = strFormula.Trim()
             If Not strFormula.StartsWith("=RTD(", StringComparison.OrdinalIgnoreCase) OrElse Not strFormula.EndsWith(")") Then Return False
             Dim strBody As String = strFormula.Substring(5, strFormula.Length - 6)
-            Dim strSep As String = ","
             Dim cArgs As New List(Of Object)
             Dim sb As New StringBuilder
             Dim bQuoted As Boolean = False
@@ -226,10 +225,9 @@ Namespace Microsoft.Office.Interop.Excel
                     Else
                         bQuoted = Not bQuoted
                     End If
-                ElseIf Not bQuoted AndAlso String.CompareOrdinal(strBody, i, strSep, 0, strSep.Length) = 0 Then
+                ElseIf Not bQuoted AndAlso ch = ","c Then
                     cArgs.Add(sb.ToString())
                     sb.Clear()
-                    i += strSep.Length - 1
                 ElseIf bQuoted OrElse Not Char.IsWhiteSpace(ch) Then
                     sb.Append(ch)
                 End If
