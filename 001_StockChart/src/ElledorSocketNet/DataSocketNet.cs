@@ -26,7 +26,7 @@ namespace ElledorSocketNet
         protected volatile bool m_bShuttingDown = false;           // for graceful shutdown
         public bool m_bConnected = false;
         public int m_nLocalPort;
-        public int _nThreadID;
+        public int m_nThreadId;
         protected Action<string> m_delErrorHandler = null;
         protected Action<BaseMsg> m_delMsgHandler = null;
         public Thread m_thrReceive;
@@ -82,7 +82,7 @@ namespace ElledorSocketNet
 
                 m_bConnected = true;
                 // The local port number also serves as the thread id reported to the terminal.
-                _nThreadID = m_nLocalPort = ((System.Net.IPEndPoint)(this.LocalEndPoint)).Port;
+                m_nThreadId = m_nLocalPort = ((System.Net.IPEndPoint)(this.LocalEndPoint)).Port;
 
                 StartReceiveLoop();
             }
@@ -256,7 +256,7 @@ namespace ElledorSocketNet
             msg.m_strSourceHostName = "StationUser";
             msg.m_strSourceIp = "127.0.0.1";
             msg.m_nSourcePort = m_nLocalPort;
-            msg.m_nSourceThreadId = _nThreadID;
+            msg.m_nSourceThreadId = m_nThreadId;
         }
 
         /// <summary>

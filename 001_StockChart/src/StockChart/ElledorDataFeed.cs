@@ -37,7 +37,7 @@ namespace StockChart
         const int PROCESS_TYPE_MESSAGE_PROCESSING = 154;
 
         public int Port { get { return _socket.m_nLocalPort; } }
-        public int ThreadID { get { return _socket._nThreadID; } }
+        public int ThreadID { get { return _socket.m_nThreadId; } }
         public DateTime OldestDate { get { return _dateOldest; } }
 
         private DataSocketNet _socket = null;
@@ -52,7 +52,7 @@ namespace StockChart
         /// Set only by a STATION_CONFIG_MSG; IsEntitled reads it, so chart and quote replies that
         /// arrive before the config message are entitled to nothing but code 127.
         /// </summary>
-        StationConfigMsg _StationConfig;                    // the one and only instance
+        StationConfigMsg _stationConfig;                    // the one and only instance
         public bool _bActive = true;                         // is the station still running?
         List<String> _listSubscribedSymbols = new List<string>();
         string m_strName = "Sterling Trader Pro";
@@ -341,7 +341,7 @@ namespace StockChart
                 _socket.SetSourceInfo(msg);
                 // Set after SetSourceInfo because the thread id only exists once Connect has set
                 // it from the local port.
-                msg.m_dwThreadId = (uint)_socket._nThreadID;
+                msg.m_dwThreadId = (uint)_socket.m_nThreadId;
                 _socket.Send(msg);
             }
             catch (SocketException se)
@@ -642,10 +642,10 @@ namespace StockChart
         {
             if (nEntitlement == 127)
                 return true;
-            if (_StationConfig == null || nEntitlement < 0 || nEntitlement / 32 >= _StationConfig.m_QuoteEntitlements.Length)
+            if (_stationConfig == null || nEntitlement < 0 || nEntitlement / 32 >= _stationConfig.m_QuoteEntitlements.Length)
                 return false;
-            bool bVendor = (nEntitlement == 50 && (_StationConfig.m_QuoteEntitlements[0] & (1 << 27)) != 0);
-            return (nEntitlement == 127 || ((_StationConfig.m_QuoteEntitlements[nEntitlement / 32] & (1 << (nEntitlement % 32))) != 0) || bVendor);
+            bool bVendor = (nEntitlement == 50 && (_stationConfig.m_QuoteEntitlements[0] & (1 << 27)) != 0);
+            return (nEntitlement == 127 || ((_stationConfig.m_QuoteEntitlements[nEntitlement / 32] & (1 << (nEntitlement % 32))) != 0) || bVendor);
         }
 
         /// <summary>
@@ -775,11 +775,11 @@ namespace StockChart
         /// </summary>
         void HandleStationConfigMsg(BaseMsg msg)
         {
-            _StationConfig = null;
-            _StationConfig = new StationConfigMsg(ref msg);
+            _stationConfig = null;
+            _stationConfig = new StationConfigMsg(ref msg);
             try
             {
-                _StationConfig.ElledorDecode();
+                _stationConfig.ElledorDecode();
             }
             catch (Exception ex)
             {
