@@ -461,23 +461,23 @@ namespace StockChart
                         String strSym2 = m.Groups[3].Value;
                         if (strSym1.Contains(".O")) strSym1 = strSym2;
                         strSym1 = strSym1.Trim();
-                        var li1 = new LinkInfo()
+                        var li = new LinkInfo()
                         {
                             m_action = LinkInfo.LinkActionEnum.BASE_STARTING,
                             m_strSym = strSym1,
                             m_nGroup = linkGroup
                         };
-                        _client.OnLinkInfo(li1);
+                        _client.OnLinkInfo(li);
                     }
                     break;
 
                 case GM_BASE_TERMINATING:
                     {
-                        LinkInfo li1 = new LinkInfo()
+                        LinkInfo li = new LinkInfo()
                             {
                                 m_action = LinkInfo.LinkActionEnum.BASE_TERMINATING,
                             };
-                        _client.OnLinkInfo(li1);
+                        _client.OnLinkInfo(li);
                     }
                     break;
 
@@ -519,12 +519,12 @@ namespace StockChart
                     {
                         Match m = Regex.Match(gmsg.m_strValue, @"([^,]*),([^,]*),([0-9]+)");
                         if (!m.Success) break;
-                        String sym1 = m.Groups[1].Value;
-                        String sym2 = m.Groups[2].Value;
-                        int g = Int32.Parse(m.Groups[3].Value);
+                        String strSym1 = m.Groups[1].Value;
+                        String strSym2 = m.Groups[2].Value;
+                        int linkGroup = Int32.Parse(m.Groups[3].Value);
                         // Same ".O" rule as BASE_STARTING. The exchange found by GetSymAndExch is
                         // then overwritten with "*", so only the split-off symbol is used.
-                        String symString = (!sym1.Contains(".O")) ? sym1 : sym2;
+                        String symString = (!strSym1.Contains(".O")) ? strSym1 : strSym2;
                         symString = symString.Trim();
                         String strSym = "";
                         String strExch = "";
@@ -535,7 +535,7 @@ namespace StockChart
                             m_action = LinkInfo.LinkActionEnum.SEND_LINK_SYM_CHANGE_REV_B,
                             m_strSym = strSym,
                             m_strExch = strExch,
-                            m_nGroup = g
+                            m_nGroup = linkGroup
                         };
                         _client.OnLinkInfo(li);
                     }
@@ -551,9 +551,9 @@ namespace StockChart
 
                         if (fileIndex != -1)
                         {
-                            string[] rgStr2 = gmsg.m_strValue.Split('/');
-                            path = rgStr2[0];
-                            num = Int32.Parse(rgStr2[1]);
+                            string[] rgStr = gmsg.m_strValue.Split('/');
+                            path = rgStr[0];
+                            num = Int32.Parse(rgStr[1]);
                         }
                         _client.OnSaveWorkspace(path, num);
 
