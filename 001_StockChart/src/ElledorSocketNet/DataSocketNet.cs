@@ -91,7 +91,7 @@ namespace ElledorSocketNet
                 // Connect failures are reported through the error handler on the UI thread, not
                 // thrown, so m_bConnected stays false.
                 System.Windows.Application.Current.Dispatcher.Invoke(DispatcherPriority.Loaded,
-                    (Delegate)m_delErrorHandler, "DataSocket: Error connecting to Front End: " + iep.ToString());
+                    m_delErrorHandler, "DataSocket: Error connecting to Front End: " + iep.ToString());
             }
         }
 
@@ -130,7 +130,7 @@ namespace ElledorSocketNet
             // The terminal closed the connection or the receive failed: the loop has ended, and
             // the error handler is told unless this side is shutting down.
             if (!m_bShuttingDown)
-                Application.Current.Dispatcher.BeginInvoke(DispatcherPriority.Normal, (Delegate)m_delErrorHandler, "DataSocket: Connection to Front End lost");
+                Application.Current.Dispatcher.BeginInvoke(DispatcherPriority.Normal, m_delErrorHandler, "DataSocket: Connection to Front End lost");
         }
 
         /// <summary>
@@ -165,14 +165,14 @@ namespace ElledorSocketNet
                             Match m = Regex.Match(szHeader, @"1=([0-9]+)~2=([0-9]+)~");
                             if (!m.Success)
                             {
-                                Application.Current.Dispatcher.Invoke(DispatcherPriority.Normal, (Delegate)m_delErrorHandler, "Msg header decode error");
+                                Application.Current.Dispatcher.Invoke(DispatcherPriority.Normal, m_delErrorHandler, "Msg header decode error");
                                 Array.Copy(m_data, iIndex, m_data, 0, m_nBytes);
                                 return;
                             }
                             baseMsg.m_nMsgBodyLen = Int32.Parse(m.Groups[1].Value);
                             if (baseMsg.m_nMsgBodyLen < 0 || baseMsg.m_nMsgBodyLen > 999999)
                             {
-                                Application.Current.Dispatcher.Invoke(DispatcherPriority.Normal, (Delegate)m_delErrorHandler, "Msg header decode error");
+                                Application.Current.Dispatcher.Invoke(DispatcherPriority.Normal, m_delErrorHandler, "Msg header decode error");
                                 Array.Copy(m_data, iIndex, m_data, 0, m_nBytes);
                                 return;
                             }
@@ -223,7 +223,7 @@ namespace ElledorSocketNet
                             case MsgEncoding.ELLEDOR_MSG_TYPE_1:
                                 if (!baseMsg.ElledorDecodeRoutingInfo())
                                 {
-                                    Application.Current.Dispatcher.Invoke(DispatcherPriority.Normal, (Delegate)m_delErrorHandler, "Error decoding routing info");
+                                    Application.Current.Dispatcher.Invoke(DispatcherPriority.Normal, m_delErrorHandler, "Error decoding routing info");
                                     break;
                                 }
                                 break;
@@ -246,7 +246,7 @@ namespace ElledorSocketNet
                     }
                     // Invoke blocks the receive thread until the UI thread has handled the
                     // message, so messages are handled in the order received.
-                    Application.Current.Dispatcher.Invoke(DispatcherPriority.Background, (Delegate)m_delMsgHandler, baseMsg);
+                    Application.Current.Dispatcher.Invoke(DispatcherPriority.Background, m_delMsgHandler, baseMsg);
                 }
             }    
         }

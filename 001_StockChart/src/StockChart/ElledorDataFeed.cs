@@ -356,24 +356,24 @@ namespace StockChart
         /// </summary>
         void HandleMessage(BaseMsg msg)
         {
-            switch ((int)msg.m_nMsgType)
+            switch (msg.m_nMsgType)
             {
-                case (int)MsgTypesNet.typeIdentifyMsg:
+                case MsgTypesNet.typeIdentifyMsg:
                     _client.OnIdentifyMsg();
                     break;
-                case (int)MsgTypesNet.typeStationConfigMsg:
+                case MsgTypesNet.typeStationConfigMsg:
                     HandleStationConfigMsg(msg);
                     break;
-                case (int)MsgTypesNet.typeChartRplyMsg:
+                case MsgTypesNet.typeChartRplyMsg:
                     HandleChartRplyMsg(msg);
                     break;
-                case (int)MsgTypesNet.typeQuoteMsg:
+                case MsgTypesNet.typeQuoteMsg:
                     HandleQuoteMsg(msg);
                     break;
-                case (int)MsgTypesNet.typeQuoteRplyMsg:
+                case MsgTypesNet.typeQuoteRplyMsg:
                     HandleQuoteRplyMsg(msg);
                     break;
-                case (int)MsgTypesNet.typeGeneralMsg:
+                case MsgTypesNet.typeGeneralMsg:
                     HandleGeneralMsg(msg);
                     break;
             }
@@ -713,7 +713,7 @@ namespace StockChart
             {
                 m_strCompanyName = qi.m_strCompanyName,
                 m_fLastPrice = qi.m_fLastPrice,
-                m_nPriceDisplay = (int)qi.m_nPriceDisplay,
+                m_nPriceDisplay = qi.m_nPriceDisplay,
                 m_fPrevDayClose = qi.m_fClosePrice,
                 m_nAvgVolume = qi.m_nAvgVolume,
                 m_strSym = qi.m_strSym
