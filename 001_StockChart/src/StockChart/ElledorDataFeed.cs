@@ -640,12 +640,12 @@ namespace StockChart
         /// </summary>
         bool IsEntitled(int nEntitlement)
         {
-            if (nEntitlement == 127)
+            if (nEntitlement == (int)QuoteEntitlements.qeAll)
                 return true;
             if (_stationConfig == null || nEntitlement < 0 || nEntitlement / 32 >= _stationConfig.m_QuoteEntitlements.Length)
                 return false;
             bool bVendor = (nEntitlement == 50 && (_stationConfig.m_QuoteEntitlements[0] & (1 << 27)) != 0);
-            return (nEntitlement == 127 || ((_stationConfig.m_QuoteEntitlements[nEntitlement / 32] & (1 << (nEntitlement % 32))) != 0) || bVendor);
+            return (nEntitlement == (int)QuoteEntitlements.qeAll || ((_stationConfig.m_QuoteEntitlements[nEntitlement / 32] & (1 << (nEntitlement % 32))) != 0) || bVendor);
         }
 
         /// <summary>
