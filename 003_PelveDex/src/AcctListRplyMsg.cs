@@ -14,7 +14,7 @@ namespace PelveDex
 
         private void Destroy()
         {
-            UnmanagedDestroy();
+            FreeMsg();
         }
 
         /// <summary>
@@ -67,7 +67,7 @@ namespace PelveDex
                 {
                     // Native memory is freed before the base class is disposed, on both the
                     // dispose and finalize paths.
-                    UnmanagedDestroy();
+                    FreeMsg();
                 }
                 finally
                 {
@@ -78,7 +78,7 @@ namespace PelveDex
             {
                 try
                 {
-                    UnmanagedDestroy();
+                    FreeMsg();
                 }
                 finally
                 {

@@ -13,7 +13,7 @@ namespace PelveDex
 
         private void Destroy()
         {
-            UnmanagedDestroy();
+            FreeMsg();
         }
 
         /// <summary>
@@ -64,7 +64,7 @@ namespace PelveDex
                 {
                     // Native memory is freed first; any AcctItem taken from this message must not
                     // be used after this.
-                    UnmanagedDestroy();
+                    FreeMsg();
                 }
                 finally
                 {
@@ -75,7 +75,7 @@ namespace PelveDex
             {
                 try
                 {
-                    UnmanagedDestroy();
+                    FreeMsg();
                 }
                 finally
                 {

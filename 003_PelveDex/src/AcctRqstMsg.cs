@@ -12,7 +12,7 @@ namespace PelveDex
 
         private void Destroy()
         {
-            UnmanagedDestroy();
+            FreeMsg();
         }
 
         unsafe public string m_strStation
@@ -35,7 +35,7 @@ namespace PelveDex
                 {
                     // Native memory is freed before the base, and the finally runs base disposal
                     // even if freeing throws.
-                    UnmanagedDestroy();
+                    FreeMsg();
                 }
                 finally
                 {
@@ -46,7 +46,7 @@ namespace PelveDex
             {
                 try
                 {
-                    UnmanagedDestroy();
+                    FreeMsg();
                 }
                 finally
                 {

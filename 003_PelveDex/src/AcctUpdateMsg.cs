@@ -26,7 +26,7 @@ namespace PelveDex
         /// </summary>
         private void ReleaseMessage()
         {
-            FreeNativeMessage();
+            FreeMsg();
         }
 
         /// <summary>
@@ -482,7 +482,7 @@ namespace PelveDex
                 try
                 {
                     // Called for explicit disposal.
-                    FreeNativeMessage();
+                    FreeMsg();
                 }
                 finally
                 {
@@ -494,7 +494,7 @@ namespace PelveDex
                 {
                     // Called when disposal comes from the finalizer path; the native memory is
                     // freed here too.
-                    FreeNativeMessage();
+                    FreeMsg();
                 }
                 finally
                 {

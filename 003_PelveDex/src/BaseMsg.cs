@@ -14,7 +14,7 @@ namespace PelveDex
 
         private void DisposeMsg()
         {
-            MsgDtor();
+            FreeMsg();
         }
 
         [System.Runtime.ExceptionServices.HandleProcessCorruptedStateExceptions]
@@ -26,7 +26,7 @@ namespace PelveDex
             }
             else
             {
-                MsgDtor();
+                FreeMsg();
             }
         }
 

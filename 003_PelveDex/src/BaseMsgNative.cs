@@ -39,7 +39,7 @@ namespace PelveDex
         /// </summary>
         protected unsafe T* NewMsg<T>(MsgTypes nMsgType) where T : unmanaged
         {
-            FreeNativeMessage();
+            FreeMsg();
             T* p = (T*)NativeMsg.Alloc(sizeof(T));
             m_pMsg = (CBaseMsg*)p;
             m_tRecord = typeof(T);
@@ -56,7 +56,7 @@ namespace PelveDex
             T* p = (T*)NativeMsg.Alloc(sizeof(T));
             *(CBaseMsg*)p = *msg.m_pMsg;
             msg.m_pMsg->m_pszMsg = null;
-            msg.FreeNativeMessage();
+            msg.FreeMsg();
             msg.m_pMsg = (CBaseMsg*)p;
             msg.m_tRecord = typeof(CBaseMsg);
             msg.m_usFlag |= ElledorMessage.FLAG_NO_DELETE;
@@ -67,10 +67,9 @@ namespace PelveDex
 
         /// <summary>
         /// Frees the record with what it owns (received text, item lists) unless it is borrowed;
-        /// the wrapper is null afterwards. FreeMsg, UnmanagedDestroy, Cleanup, checkDispose and
-        /// MsgDtor are the same call under the names the wrappers use.
+        /// the wrapper is null afterwards.
         /// </summary>
-        protected unsafe void FreeNativeMessage()
+        protected unsafe void FreeMsg()
         {
             if (m_pMsg != null && (m_usFlag & ElledorMessage.FLAG_NO_DELETE) == 0)
             {
@@ -80,12 +79,6 @@ namespace PelveDex
             }
             m_pMsg = null;
         }
-
-        protected void FreeMsg() { FreeNativeMessage(); }
-        protected void UnmanagedDestroy() { FreeNativeMessage(); }
-        protected void Cleanup() { FreeNativeMessage(); }
-        protected void checkDispose() { FreeNativeMessage(); }
-        private void MsgDtor() { FreeNativeMessage(); }
 
         public unsafe bool isNull()
         {
@@ -113,13 +106,13 @@ namespace PelveDex
         }
 
         /// <summary>
-        /// Freeing the record this wrapper holds frees it as FreeNativeMessage does; any other
+        /// Freeing the record this wrapper holds frees it as FreeMsg does; any other
         /// block is just freed.
         /// </summary>
         protected unsafe void free(void* p)
         {
             if (p == m_pMsg)
-                FreeNativeMessage();
+                FreeMsg();
             else
                 NativeMsg.Free(p);
         }

@@ -17,7 +17,7 @@ namespace PelveDex
 
         private void ReleaseMessage()
         {
-            FreeNativeMessage();
+            FreeMsg();
         }
 
         /// <summary>
@@ -72,7 +72,7 @@ namespace PelveDex
             if (b)
                 try
                 {
-                    FreeNativeMessage();
+                    FreeMsg();
                 }
                 finally
                 {
@@ -81,7 +81,7 @@ namespace PelveDex
             else
                 try
                 {
-                    FreeNativeMessage();
+                    FreeMsg();
                 }
                 finally
                 {

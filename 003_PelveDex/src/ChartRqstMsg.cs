@@ -17,7 +17,7 @@ namespace PelveDex
 
         private void ReleaseMessage()
         {
-            FreeNativeMessage();
+            FreeMsg();
         }
 
         /// <summary>
@@ -98,7 +98,7 @@ namespace PelveDex
             if (b)
                 try
                 {
-                    FreeNativeMessage();
+                    FreeMsg();
                 }
                 finally
                 {
@@ -107,7 +107,7 @@ namespace PelveDex
             else
                 try
                 {
-                    FreeNativeMessage();
+                    FreeMsg();
                 }
                 finally
                 {

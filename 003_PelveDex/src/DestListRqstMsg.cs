@@ -16,7 +16,7 @@ namespace PelveDex
 
         private void ReleaseMessage()
         {
-            FreeNativeMessage();
+            FreeMsg();
         }
 
         public unsafe string m_strStation
@@ -34,7 +34,7 @@ namespace PelveDex
             if (b)
                 try
                 {
-                    FreeNativeMessage();
+                    FreeMsg();
                 }
                 finally
                 {
@@ -43,7 +43,7 @@ namespace PelveDex
             else
                 try
                 {
-                    FreeNativeMessage();
+                    FreeMsg();
                 }
                 finally
                 {

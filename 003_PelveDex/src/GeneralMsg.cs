@@ -16,7 +16,7 @@ namespace PelveDex
 
         private void ReleaseMessage()
         {
-            FreeNativeMessage();
+            FreeMsg();
         }
 
         public unsafe int m_nAction
@@ -39,7 +39,7 @@ namespace PelveDex
             if (b)
                 try
                 {
-                    FreeNativeMessage();
+                    FreeMsg();
                 }
                 finally
                 {
@@ -48,7 +48,7 @@ namespace PelveDex
             else
                 try
                 {
-                    FreeNativeMessage();
+                    FreeMsg();
                 }
                 finally
                 {

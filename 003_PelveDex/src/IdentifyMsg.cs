@@ -16,7 +16,7 @@ namespace PelveDex
 
         private void ReleaseMessage()
         {
-            FreeNativeMessage();
+            FreeMsg();
         }
 
         public unsafe string m_strPid
@@ -73,7 +73,7 @@ namespace PelveDex
             if (b)
                 try
                 {
-                    FreeNativeMessage();
+                    FreeMsg();
                 }
                 finally
                 {
@@ -82,7 +82,7 @@ namespace PelveDex
             else
                 try
                 {
-                    FreeNativeMessage();
+                    FreeMsg();
                 }
                 finally
                 {

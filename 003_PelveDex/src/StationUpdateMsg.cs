@@ -122,31 +122,31 @@ namespace PelveDex
 		public String m_strUser5 { get { return new String(Module1.get_char_string(&(m_pMsg->m_achUser5))); } }
 
 		/// <summary>
-		/// Private overload that only runs Cleanup; it is called from the protected override so
+		/// Private overload that only runs FreeMsg; it is called from the protected override so
 		/// that native cleanup happens before the base class disposes.
 		/// </summary>
 		private void Dispose()
 		{
-			Cleanup();
+			FreeMsg();
 		}
 
 		/// <summary>
 		/// This attribute lets the try and finally see corrupted-state exceptions from native code,
-		/// so base.Dispose still runs when Cleanup faults.
+		/// so base.Dispose still runs when FreeMsg faults.
 		/// </summary>
 		[System.Runtime.ExceptionServices.HandleProcessCorruptedStateExceptions]
 		override protected void Dispose([MarshalAs(UnmanagedType.U1)] bool b)
 		{
 			try
 			{
-				// Cleanup runs first so that native resources are released while this wrapper is
+				// FreeMsg runs first so that native resources are released while this wrapper is
 				// still intact.
 				Dispose();
 			}
 
 			finally
 			{
-				// Inside finally so that base disposal runs even if Cleanup throws.
+				// Inside finally so that base disposal runs even if FreeMsg throws.
 				base.Dispose(b);
 			}
 		}

@@ -54,11 +54,11 @@ namespace PelveDex
 
 		private void Dispose()
 		{
-			Cleanup();
+			FreeMsg();
 		}
 
 		/// <summary>
-		/// Lets corrupted-state exceptions from native Cleanup reach the finally, so base.Dispose
+		/// Lets corrupted-state exceptions from native FreeMsg reach the finally, so base.Dispose
 		/// still runs.
 		/// </summary>
 		[System.Runtime.ExceptionServices.HandleProcessCorruptedStateExceptions]

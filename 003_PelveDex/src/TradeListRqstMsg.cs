@@ -12,7 +12,7 @@ namespace PelveDex
 
         private void CheckDisposed()
             {
-            checkDispose();
+            FreeMsg();
             }
 
         public unsafe String m_strStation
@@ -118,13 +118,13 @@ namespace PelveDex
         [System.Runtime.ExceptionServices.HandleProcessCorruptedStateExceptions]
         protected override void Dispose([System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.U1)] bool b)
             {
-            // Both branches run the same check, then pass the disposing flag on; the finally
-            // guarantees the base class releases its resources even if the check throws.
+            // Both branches free the native message, then pass the disposing flag on; the finally
+            // guarantees the base class releases its resources even if freeing throws.
             if (b)
                 {
                 try
                     {
-                    checkDispose();
+                    FreeMsg();
                     }
                 finally
                     {
@@ -134,7 +134,7 @@ namespace PelveDex
                 }
             try
                 {
-                checkDispose();
+                FreeMsg();
                 }
             finally
                 {
