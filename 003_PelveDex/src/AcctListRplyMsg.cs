@@ -12,7 +12,7 @@ namespace PelveDex
         CAcctListRplyMsg* m_pMsg;
         __POSITION* m_pos;
 
-        private void Destroy()
+        private void DestroyMsg()
         {
             FreeMsg();
         }

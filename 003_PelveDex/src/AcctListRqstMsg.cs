@@ -10,7 +10,7 @@ namespace PelveDex
     {
         CAcctListRqstMsg* m_pMsg;
 
-        private void Destroy()
+        private void DestroyMsg()
         {
             FreeMsg();
         }

@@ -11,7 +11,7 @@ namespace PelveDex
         CAcctRplyMsg* m_pMsg;
         __POSITION* m_pos;
 
-        private void Destroy()
+        private void DestroyMsg()
         {
             FreeMsg();
         }

@@ -10,7 +10,7 @@ namespace PelveDex
     {
         CAcctRqstMsg* m_pMsg;
 
-        private void Destroy()
+        private void DestroyMsg()
         {
             FreeMsg();
         }

@@ -24,7 +24,7 @@ namespace PelveDex
         /// <summary>
         /// Frees the native message through the shared base helper, the same call Dispose makes.
         /// </summary>
-        private void ReleaseMessage()
+        private void DestroyMsg()
         {
             FreeMsg();
         }

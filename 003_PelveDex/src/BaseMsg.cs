@@ -12,7 +12,7 @@ namespace PelveDex
             m_bCallDtor = true;
         }
 
-        private void DisposeMsg()
+        private void DestroyMsg()
         {
             FreeMsg();
         }
@@ -22,7 +22,7 @@ namespace PelveDex
         {
             if (bDisposing)
             {
-                DisposeMsg();
+                DestroyMsg();
             }
             else
             {

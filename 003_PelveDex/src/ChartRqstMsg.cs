@@ -15,7 +15,7 @@ namespace PelveDex
         unsafe CChartRqstMsg* m_pMsg = null;
         #endregion // instance data
 
-        private void ReleaseMessage()
+        private void DestroyMsg()
         {
             FreeMsg();
         }

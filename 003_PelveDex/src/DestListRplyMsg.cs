@@ -20,7 +20,7 @@ namespace PelveDex
         unsafe __POSITION* m_pos = null;
         #endregion // instance data
 
-        private void ReleaseMessage()
+        private void DestroyMsg()
         {
             FreeMsg();
         }

@@ -14,7 +14,7 @@ namespace PelveDex
         unsafe CIdentifyMsg* m_pMsg = null;
         #endregion // instance data
 
-        private void ReleaseMessage()
+        private void DestroyMsg()
         {
             FreeMsg();
         }

@@ -223,7 +223,7 @@ namespace PelveDex
 		#endregion wrapper properties
 		#region virtual methods
 
-		private void Destroy()
+		private void DestroyMsg()
 		{
 			Release();
 		}

@@ -33,7 +33,7 @@ namespace PelveDex
 		#endregion wrapper properties
 		#region virtual methods
 
-		private void Destroy()
+		private void DestroyMsg()
 		{
 			Release();
 		}

@@ -34,7 +34,7 @@ namespace PelveDex
 		#endregion wrapper properties
 		#region virtual methods
 
-		private void Destroy()
+		private void DestroyMsg()
 		{
 			Release();
 		}

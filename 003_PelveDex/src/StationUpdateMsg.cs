@@ -122,10 +122,10 @@ namespace PelveDex
 		public String m_strUser5 { get { return new String(Module1.get_char_string(&(m_pMsg->m_achUser5))); } }
 
 		/// <summary>
-		/// Private overload that only runs FreeMsg; it is called from the protected override so
+		/// Private helper that only runs FreeMsg; it is called from the protected override so
 		/// that native cleanup happens before the base class disposes.
 		/// </summary>
-		private void Dispose()
+		private void DestroyMsg()
 		{
 			FreeMsg();
 		}
@@ -141,7 +141,7 @@ namespace PelveDex
 			{
 				// FreeMsg runs first so that native resources are released while this wrapper is
 				// still intact.
-				Dispose();
+				DestroyMsg();
 			}
 
 			finally

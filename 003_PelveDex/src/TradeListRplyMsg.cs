@@ -52,7 +52,7 @@ namespace PelveDex
 		public int m_nRqstRecordCnt { get { return m_pMsg->m_nRqstRecordCnt; } set { m_pMsg->m_nRqstRecordCnt = value; } }
 		public int m_nDbsNo { get { return m_pMsg->m_nDbsNo; } set { m_pMsg->m_nDbsNo = value; } }
 
-		private void Dispose()
+		private void DestroyMsg()
 		{
 			FreeMsg();
 		}
@@ -66,7 +66,7 @@ namespace PelveDex
 		{
 			try
 			{
-				Dispose();
+				DestroyMsg();
 			}
 
 			finally

@@ -10,7 +10,7 @@ namespace PelveDex
         {
         private unsafe CTradeListRqstMsg* m_pMsg;
 
-        private void CheckDisposed()
+        private void DestroyMsg()
             {
             FreeMsg();
             }
