@@ -52,11 +52,11 @@ namespace PelveDex
         public unsafe string m_strAggregateId
         {
             // The copy stops at the first zero character, so the buffer must be zero-terminated.
-            get { CSTRING tmp = m_pMsg->m_sAggregateId; return new string((char*)tmp.m_strValue.data()); }
+            get { return new string((char*)m_pMsg->m_sAggregateId.m_strValue.data()); }
         }
         public unsafe string m_strClearId
         {
-            get { CSTRING tmp = m_pMsg->m_sClearId; return new string((char*)tmp.m_strValue.data()); }
+            get { return new string((char*)m_pMsg->m_sClearId.m_strValue.data()); }
         }
 
         public unsafe int m_nLongSaleEnforcement
@@ -72,11 +72,11 @@ namespace PelveDex
         }
         public unsafe string m_strBoAcct
         {
-            get { CSTRING tmp = m_pMsg->m_sBoAcct; return new string((char*)tmp.m_strValue.data()); }
+            get { return new string((char*)m_pMsg->m_sBoAcct.m_strValue.data()); }
         }
         public unsafe string m_strBoGroupId
         {
-            get { CSTRING tmp = m_pMsg->m_sBoGroupId; return new string((char*)tmp.m_strValue.data()); }
+            get { return new string((char*)m_pMsg->m_sBoGroupId.m_strValue.data()); }
         }
         /// <summary>
         /// Single-byte code fields are stored as sbyte to match the native char; values above 127
@@ -99,16 +99,16 @@ namespace PelveDex
         }
         public unsafe string m_strServerId
         {
-            get { CSTRING tmp = m_pMsg->m_sServerId; return new string((char*)tmp.m_strValue.data()); }
+            get { return new string((char*)m_pMsg->m_sServerId.m_strValue.data()); }
         }
         public unsafe string m_strUpdateTime
         {
-            get { CSTRING tmp = m_pMsg->m_sUpdateTime; return new string((char*)tmp.m_strValue.data()); }
+            get { return new string((char*)m_pMsg->m_sUpdateTime.m_strValue.data()); }
         }
 
         public unsafe string m_strCommName
         {
-            get { CSTRING tmp = m_pMsg->m_sCommName; return new string((char*)tmp.m_strValue.data()); }
+            get { return new string((char*)m_pMsg->m_sCommName.m_strValue.data()); }
         }
         public unsafe double m_fRate
         {
@@ -148,7 +148,7 @@ namespace PelveDex
         }
         public unsafe string m_strOptionsCommName
         {
-            get { CSTRING tmp = m_pMsg->m_sOptionsCommName; return new string((char*)tmp.m_strValue.data()); }
+            get { return new string((char*)m_pMsg->m_sOptionsCommName.m_strValue.data()); }
         }
         public unsafe double m_fOptionsRate
         {
@@ -199,19 +199,19 @@ namespace PelveDex
         }
         public unsafe string m_strAcct
         {
-            get { CSTRING tmp = m_pMsg->m_acct; return new string((char*)tmp.m_strValue.data()); }
+            get { return new string((char*)m_pMsg->m_acct.m_strValue.data()); }
         }
         public unsafe string m_strOldAcct
         {
-            get { CSTRING tmp = m_pMsg->m_sOldAcct; return new string((char*)tmp.m_strValue.data()); }
+            get { return new string((char*)m_pMsg->m_sOldAcct.m_strValue.data()); }
         }
         public unsafe string m_strDescription
         {
-            get { CSTRING tmp = m_pMsg->m_sDescription; return new string((char*)tmp.m_strValue.data()); }
+            get { return new string((char*)m_pMsg->m_sDescription.m_strValue.data()); }
         }
         public unsafe string m_strGroupId
         {
-            get { CSTRING tmp = m_pMsg->m_sGroupId; return new string((char*)tmp.m_strValue.data()); }
+            get { return new string((char*)m_pMsg->m_sGroupId.m_strValue.data()); }
         }
         /// <summary>
         /// Read-only here, unlike the later flag words, which can also be set.
@@ -222,23 +222,23 @@ namespace PelveDex
         }
         public unsafe string m_strUser1
         {
-            get { CSTRING tmp = m_pMsg->m_sUser1; return new string((char*)tmp.m_strValue.data()); }
+            get { return new string((char*)m_pMsg->m_sUser1.m_strValue.data()); }
         }
         public unsafe string m_strUser2
         {
-            get { CSTRING tmp = m_pMsg->m_sUser2; return new string((char*)tmp.m_strValue.data()); }
+            get { return new string((char*)m_pMsg->m_sUser2.m_strValue.data()); }
         }
         public unsafe string m_strUser3
         {
-            get { CSTRING tmp = m_pMsg->m_sUser3; return new string((char*)tmp.m_strValue.data()); }
+            get { return new string((char*)m_pMsg->m_sUser3.m_strValue.data()); }
         }
         public unsafe string m_strUser4
         {
-            get { CSTRING tmp = m_pMsg->m_sUser4; return new string((char*)tmp.m_strValue.data()); }
+            get { return new string((char*)m_pMsg->m_sUser4.m_strValue.data()); }
         }
         public unsafe string m_strUser5
         {
-            get { CSTRING tmp = m_pMsg->m_sUser5; return new string((char*)tmp.m_strValue.data()); }
+            get { return new string((char*)m_pMsg->m_sUser5.m_strValue.data()); }
         }
 
         public unsafe double m_fEquity
@@ -290,7 +290,7 @@ namespace PelveDex
         }
         public unsafe string m_strNotes
         {
-            get { CSTRING tmp = m_pMsg->m_sNotes; return new string((char*)tmp.m_strValue.data()); }
+            get { return new string((char*)m_pMsg->m_sNotes.m_strValue.data()); }
         }
         public unsafe int m_nGetBuyPower
         {
@@ -367,7 +367,7 @@ namespace PelveDex
         /// </summary>
         public unsafe string m_strBaseCurrency
         {
-            get { CSTRING tmp = m_pMsg->m_saBaseCurrency; return new string((char*)tmp.m_strValue.data()); }
+            get { return new string((char*)m_pMsg->m_saBaseCurrency.m_strValue.data()); }
         }
         public unsafe double m_fMinSymPrice
         {

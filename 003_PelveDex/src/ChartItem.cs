@@ -41,13 +41,13 @@ namespace PelveDex
         }
         public unsafe string m_strTime
         {
-            // Copies the native time value and reads its text; the returned string does not follow
+            // Reads the text of the native time value; the returned string does not follow
             // later changes to the record.
-            get { CTIME tmp = new CTIME(); tmp = m_pItem->m_tm; return new string((char*)tmp.m_strTime.data()); }
+            get { return new string((char*)m_pItem->m_tm.m_strTime.data()); }
         }
         public unsafe string m_strId
         {
-            get { CSTRING tmp = m_pItem->m_sId; return new string((char*)tmp.m_strValue.data()); }
+            get { return new string((char*)m_pItem->m_sId.m_strValue.data()); }
         }
         public unsafe int m_nRecordId
         {

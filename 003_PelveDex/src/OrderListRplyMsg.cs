@@ -1168,10 +1168,7 @@ namespace PelveDex
 		/// </summary>
 		unsafe public int GetOrderUpdateItemCount()
 		{
-			int ret = 0;
-
-			ret = m_pMsg->m_nOrderUpdateItemCount;
-			return ret;
+			return m_pMsg->m_nOrderUpdateItemCount;
 		}
 
 		/// <summary>

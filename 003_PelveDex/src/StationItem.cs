@@ -17,9 +17,7 @@ namespace PelveDex
         /// </summary>
         public StationItem()
         {
-            List <RoutingItem > a = new List<RoutingItem >();
-            m_listRouting = a;
-            a.Clear();
+            m_listRouting = new List<RoutingItem>();
         }
         unsafe public string m_strStation
         {
