@@ -35,9 +35,9 @@ namespace PelveDex
         public unsafe bool m_bExemptHardToBorrow
         {
             [return: MarshalAs(UnmanagedType.U1)]
-            get { return ((CAcctMaintRqstMsg*)(m_pMsg))->m_bExemptHardToBorrow; }
+            get { return m_pMsg->m_bExemptHardToBorrow; }
             [param: MarshalAs(UnmanagedType.U1)]
-            set { ((CAcctMaintRqstMsg*)(m_pMsg))->m_bExemptHardToBorrow = value; }
+            set { m_pMsg->m_bExemptHardToBorrow = value; }
         }
         public unsafe int m_nShortSaleEnforcement
         {
@@ -52,11 +52,11 @@ namespace PelveDex
         public unsafe string m_strAggregateId
         {
             // The copy stops at the first zero character, so the buffer must be zero-terminated.
-            get { return new string((char*)m_pMsg->m_sAggregateId.m_strValue.data()); }
+            get { return new string(m_pMsg->m_sAggregateId.m_strValue.data()); }
         }
         public unsafe string m_strClearId
         {
-            get { return new string((char*)m_pMsg->m_sClearId.m_strValue.data()); }
+            get { return new string(m_pMsg->m_sClearId.m_strValue.data()); }
         }
 
         public unsafe int m_nLongSaleEnforcement
@@ -72,11 +72,11 @@ namespace PelveDex
         }
         public unsafe string m_strBoAcct
         {
-            get { return new string((char*)m_pMsg->m_sBoAcct.m_strValue.data()); }
+            get { return new string(m_pMsg->m_sBoAcct.m_strValue.data()); }
         }
         public unsafe string m_strBoGroupId
         {
-            get { return new string((char*)m_pMsg->m_sBoGroupId.m_strValue.data()); }
+            get { return new string(m_pMsg->m_sBoGroupId.m_strValue.data()); }
         }
         /// <summary>
         /// Single-byte code fields are stored as sbyte to match the native char; values above 127
@@ -99,16 +99,16 @@ namespace PelveDex
         }
         public unsafe string m_strServerId
         {
-            get { return new string((char*)m_pMsg->m_sServerId.m_strValue.data()); }
+            get { return new string(m_pMsg->m_sServerId.m_strValue.data()); }
         }
         public unsafe string m_strUpdateTime
         {
-            get { return new string((char*)m_pMsg->m_sUpdateTime.m_strValue.data()); }
+            get { return new string(m_pMsg->m_sUpdateTime.m_strValue.data()); }
         }
 
         public unsafe string m_strCommName
         {
-            get { return new string((char*)m_pMsg->m_sCommName.m_strValue.data()); }
+            get { return new string(m_pMsg->m_sCommName.m_strValue.data()); }
         }
         public unsafe double m_fRate
         {
@@ -148,7 +148,7 @@ namespace PelveDex
         }
         public unsafe string m_strOptionsCommName
         {
-            get { return new string((char*)m_pMsg->m_sOptionsCommName.m_strValue.data()); }
+            get { return new string(m_pMsg->m_sOptionsCommName.m_strValue.data()); }
         }
         public unsafe double m_fOptionsRate
         {
@@ -199,19 +199,19 @@ namespace PelveDex
         }
         public unsafe string m_strAcct
         {
-            get { return new string((char*)m_pMsg->m_acct.m_strValue.data()); }
+            get { return new string(m_pMsg->m_acct.m_strValue.data()); }
         }
         public unsafe string m_strOldAcct
         {
-            get { return new string((char*)m_pMsg->m_sOldAcct.m_strValue.data()); }
+            get { return new string(m_pMsg->m_sOldAcct.m_strValue.data()); }
         }
         public unsafe string m_strDescription
         {
-            get { return new string((char*)m_pMsg->m_sDescription.m_strValue.data()); }
+            get { return new string(m_pMsg->m_sDescription.m_strValue.data()); }
         }
         public unsafe string m_strGroupId
         {
-            get { return new string((char*)m_pMsg->m_sGroupId.m_strValue.data()); }
+            get { return new string(m_pMsg->m_sGroupId.m_strValue.data()); }
         }
         /// <summary>
         /// Read-only here, unlike the later flag words, which can also be set.
@@ -222,23 +222,23 @@ namespace PelveDex
         }
         public unsafe string m_strUser1
         {
-            get { return new string((char*)m_pMsg->m_sUser1.m_strValue.data()); }
+            get { return new string(m_pMsg->m_sUser1.m_strValue.data()); }
         }
         public unsafe string m_strUser2
         {
-            get { return new string((char*)m_pMsg->m_sUser2.m_strValue.data()); }
+            get { return new string(m_pMsg->m_sUser2.m_strValue.data()); }
         }
         public unsafe string m_strUser3
         {
-            get { return new string((char*)m_pMsg->m_sUser3.m_strValue.data()); }
+            get { return new string(m_pMsg->m_sUser3.m_strValue.data()); }
         }
         public unsafe string m_strUser4
         {
-            get { return new string((char*)m_pMsg->m_sUser4.m_strValue.data()); }
+            get { return new string(m_pMsg->m_sUser4.m_strValue.data()); }
         }
         public unsafe string m_strUser5
         {
-            get { return new string((char*)m_pMsg->m_sUser5.m_strValue.data()); }
+            get { return new string(m_pMsg->m_sUser5.m_strValue.data()); }
         }
 
         public unsafe double m_fEquity
@@ -290,7 +290,7 @@ namespace PelveDex
         }
         public unsafe string m_strNotes
         {
-            get { return new string((char*)m_pMsg->m_sNotes.m_strValue.data()); }
+            get { return new string(m_pMsg->m_sNotes.m_strValue.data()); }
         }
         public unsafe int m_nGetBuyPower
         {
@@ -367,7 +367,7 @@ namespace PelveDex
         /// </summary>
         public unsafe string m_strBaseCurrency
         {
-            get { return new string((char*)m_pMsg->m_saBaseCurrency.m_strValue.data()); }
+            get { return new string(m_pMsg->m_saBaseCurrency.m_strValue.data()); }
         }
         public unsafe double m_fMinSymPrice
         {

@@ -43,11 +43,11 @@ namespace PelveDex
         {
             // Reads the text of the native time value; the returned string does not follow
             // later changes to the record.
-            get { return new string((char*)m_pItem->m_tm.m_strTime.data()); }
+            get { return new string(m_pItem->m_tm.m_strTime.data()); }
         }
         public unsafe string m_strId
         {
-            get { return new string((char*)m_pItem->m_sId.m_strValue.data()); }
+            get { return new string(m_pItem->m_sId.m_strValue.data()); }
         }
         public unsafe int m_nRecordId
         {

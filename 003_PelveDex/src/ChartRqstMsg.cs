@@ -25,22 +25,22 @@ namespace PelveDex
         /// </summary>
         public unsafe string m_strSym
         {
-            get { return new string((char*)m_pMsg->m_sSym.m_strValue.data()); }
+            get { return new string(m_pMsg->m_sSym.m_strValue.data()); }
             set { NativeMsg.SetString(&m_pMsg->m_sSym, value); }
          }
         public unsafe string m_strEndTime
         {
-            get { return new string((char*)m_pMsg->m_sEndTime.m_strValue.data()); }
+            get { return new string(m_pMsg->m_sEndTime.m_strValue.data()); }
             set { NativeMsg.SetString(&m_pMsg->m_sEndTime, value); }
         }
         public unsafe string m_strStartTime
         {
-            get { return new string((char*)m_pMsg->m_sStartTime.m_strValue.data()); }
+            get { return new string(m_pMsg->m_sStartTime.m_strValue.data()); }
             set { NativeMsg.SetString(&m_pMsg->m_sStartTime, value); }
         }
         public unsafe string m_strId
         {
-            get { return new string((char*)m_pMsg->m_sId.m_strValue.data()); }
+            get { return new string(m_pMsg->m_sId.m_strValue.data()); }
             set { NativeMsg.SetString(&m_pMsg->m_sId, value); }
         }
         public unsafe sbyte m_chExch

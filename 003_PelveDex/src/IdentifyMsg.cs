@@ -25,7 +25,7 @@ namespace PelveDex
             {
                 // Reads the inline buffer directly; this gives correct text only while the native
                 // string is stored inline and zero-terminated.
-                return new string((char*)m_pMsg->m_pid.m_strValue._Bx._Buf);
+                return new string(m_pMsg->m_pid.m_strValue._Bx._Buf);
             }
             set { NativeMsg.SetString(&m_pMsg->m_pid, value); }
         }
@@ -40,7 +40,7 @@ namespace PelveDex
             get
             {
                 // Same direct inline-buffer read as the process id.
-                return new string((char*)m_pMsg->m_LocalHostName.m_strValue._Bx._Buf);
+                return new string(m_pMsg->m_LocalHostName.m_strValue._Bx._Buf);
             }
         }
         public unsafe string m_strLocalIp
@@ -48,7 +48,7 @@ namespace PelveDex
             get
             {
                 // Same direct inline-buffer read as the process id.
-                return new string((char*)m_pMsg->m_LocalIp.m_strValue._Bx._Buf);
+                return new string(m_pMsg->m_LocalIp.m_strValue._Bx._Buf);
             }
         }
         public unsafe int m_nLocalPort
