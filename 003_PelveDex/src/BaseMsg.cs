@@ -41,23 +41,23 @@ namespace PelveDex
         unsafe public bool ElledorDecodeRoutingInfo()
         {
             // The native call returns an integer, and any nonzero value becomes true.
-            return Convert.ToBoolean(wrapped.CMsgMethods.ElledorDecodeRoutingInfo(m_pMsg));
+            return Convert.ToBoolean(CBaseMsgMethods.ElledorDecodeRoutingInfo(m_pMsg));
         }
 
         unsafe public void ElledorDecodeBase2()
         {
-            wrapped.CMsgMethods.ElledorDecodeBase2(m_pMsg);
+            CBaseMsgMethods.ElledorDecodeBase2(m_pMsg);
         }
 
         unsafe public bool IsReject()
         {
-            return Convert.ToBoolean(wrapped.CMsgMethods.IsReject(m_pMsg));
+            return Convert.ToBoolean(CBaseMsgMethods.IsReject(m_pMsg));
         }
 
         unsafe public bool IsRejectReason(MsgRejectReasonsNet nReason)
         {
             // The cast assumes both reject-reason enums give each reason the same numeric value.
-            return Convert.ToBoolean(wrapped.CMsgMethods.IsRejectReason(m_pMsg, (MsgRejectReasons)nReason));
+            return Convert.ToBoolean(CBaseMsgMethods.IsRejectReason(m_pMsg, (MsgRejectReasons)nReason));
         }
         #endregion // publicly visible interface
 

@@ -123,14 +123,11 @@ namespace PelveDex
         public static CTradeUpdateItem* get_first_trade_item(CTradeListRplyMsg* p) { return (CTradeUpdateItem*)NativeList.First(&p->m_TradeUpdateItems); }
         public static CTradeUpdateItem* get_next_trade_item(CTradeListRplyMsg* p) { return (CTradeUpdateItem*)NativeList.Next(&p->m_TradeUpdateItems); }
     }
-}
 
-namespace PelveDex.wrapped
-{
     /// <summary>
     /// The header-level calls BaseMsg makes on its record.
     /// </summary>
-    public static unsafe class CMsgMethods
+    public static unsafe class CBaseMsgMethods
     {
         public static int ElledorDecodeRoutingInfo(CBaseMsg* p) { return WireCodec.DecodeRoutingInfo(p) ? 1 : 0; }
         public static void ElledorDecodeBase2(CBaseMsg* p) { WireCodec.DecodeRoutingInfo(p); }
