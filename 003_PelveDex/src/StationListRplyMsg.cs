@@ -17,30 +17,30 @@ namespace PelveDex
         unsafe public StationItem GetFirstStationItem()
         {
             __POSITION* pos;
-            CStationItem* g;
-            StationItem h = new StationItem();
-            g = NativeMsg.FirstStationItem (m_pMsg);
-            h.m_pItem = g;
+            CStationItem* pItem;
+            StationItem item = new StationItem();
+            pItem = NativeMsg.FirstStationItem (m_pMsg);
+            item.m_pItem = pItem;
             // A null item means no stations; the routing walk is skipped and the list stays empty.
-            if (g != null)
+            if (pItem != null)
             {
-                for (pos = g->m_pos; pos != null;)		// walk the list
+                for (pos = pItem->m_pos; pos != null;)		// walk the list
                 {
-                    __POSITION* p1;
-                    CRoutingItem* h1;
+                    __POSITION* pNode;
+                    CRoutingItem* pRoutingItem;
                     // The next pointer is read before the node's data is used, so the walk keeps
                     // its place whatever is done with the current node.
-                    p1 = pos;
+                    pNode = pos;
                     pos = pos->next;
                     // Each node's data is taken as a routing entry; the wrappers point into native
                     // memory and die with this message.
-                    h1 = (CRoutingItem*)p1->data;							        // get object
-                    RoutingItem h2 = new RoutingItem();
-                    h2.m_pItem = h1;
-                    h.m_listRouting.Add(h2);
+                    pRoutingItem = (CRoutingItem*)pNode->data;							        // get object
+                    RoutingItem routingItem = new RoutingItem();
+                    routingItem.m_pItem = pRoutingItem;
+                    item.m_listRouting.Add(routingItem);
                 }
             }
-            return h;
+            return item;
         }
         /// <summary>
         /// Continues from the native cursor set by GetFirstStationItem and builds the routing list
@@ -49,25 +49,25 @@ namespace PelveDex
         unsafe public StationItem GetNextStationItem()
         {
             __POSITION* pos;
-            CStationItem* g;
-            StationItem h = new StationItem();
-            g = NativeMsg.NextStationItem (m_pMsg);
-            h.m_pItem = g;
-            if (g != null)
+            CStationItem* pItem;
+            StationItem item = new StationItem();
+            pItem = NativeMsg.NextStationItem (m_pMsg);
+            item.m_pItem = pItem;
+            if (pItem != null)
             {
-                for (pos = g->m_pos; pos != null;)		// walk the list
+                for (pos = pItem->m_pos; pos != null;)		// walk the list
                 {
-                    __POSITION* p1;
-                    CRoutingItem* h1;
-                    p1 = pos;
+                    __POSITION* pNode;
+                    CRoutingItem* pRoutingItem;
+                    pNode = pos;
                     pos = pos->next;
-                    h1 = (CRoutingItem*)p1->data;							        // get object
-                    RoutingItem h2 = new RoutingItem();
-                    h2.m_pItem = h1;
-                    h.m_listRouting.Add(h2);
+                    pRoutingItem = (CRoutingItem*)pNode->data;							        // get object
+                    RoutingItem routingItem = new RoutingItem();
+                    routingItem.m_pItem = pRoutingItem;
+                    item.m_listRouting.Add(routingItem);
                 }
             }
-            return h;
+            return item;
         }
         [System.Runtime.ExceptionServices.HandleProcessCorruptedStateExceptions ]
         protected override void Dispose (bool b)
