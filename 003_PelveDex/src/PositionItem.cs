@@ -397,7 +397,7 @@ namespace PelveDex
 		{
 			// Returns true when the reply had no item to hand out, which is how a caller knows to
 			// stop looping over items.
-			return !(this.m_pItem != null);
+			return this.m_pItem == null;
 		}
 	#endregion	// PositionItem.isNull
 	}

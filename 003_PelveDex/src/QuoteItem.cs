@@ -142,7 +142,7 @@ namespace PelveDex
 		public unsafe bool IsNull()
 		{
 			// Returns true when the reply had no quote item to hand out.
-			return !(this.m_pQI != null);
+			return this.m_pQI == null;
 		}
 	#endregion	// QuoteItem::IsNull
 	}
