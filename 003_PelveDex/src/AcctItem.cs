@@ -19,11 +19,11 @@ namespace PelveDex
         /// Each text getter builds a fresh managed string, so repeated reads allocate and are not
         /// the same instance.
         /// </summary>
-        unsafe public string m_strAcct { get { return new string(Module1.getCStringBuffer(&(m_pItem->m_szAcct))); } }
-        unsafe public string m_strDescription { get { return new string(Module1.getCStringBuffer(&(m_pItem->m_szDescription))); } }
-        unsafe public string m_strGroupId { get { return new string(Module1.getCStringBuffer(&(m_pItem->m_szGroupId))); } }
-        unsafe public string m_strServerId { get { return new string(Module1.getCStringBuffer(&(m_pItem->m_szServerId))); } }
-        unsafe public string m_strBoAcct { get { return new string(Module1.getCStringBuffer(&(m_pItem->m_szBoAcct))); } }
+        unsafe public string m_strAcct { get { return new string(NativeMsg.GetStringBuffer(&(m_pItem->m_szAcct))); } }
+        unsafe public string m_strDescription { get { return new string(NativeMsg.GetStringBuffer(&(m_pItem->m_szDescription))); } }
+        unsafe public string m_strGroupId { get { return new string(NativeMsg.GetStringBuffer(&(m_pItem->m_szGroupId))); } }
+        unsafe public string m_strServerId { get { return new string(NativeMsg.GetStringBuffer(&(m_pItem->m_szServerId))); } }
+        unsafe public string m_strBoAcct { get { return new string(NativeMsg.GetStringBuffer(&(m_pItem->m_szBoAcct))); } }
         /// <summary>
         /// Single-byte codes held as SByte; values above 127 read back negative.
         /// </summary>
@@ -41,16 +41,16 @@ namespace PelveDex
         /// Boolean setters store straight into the native field.
         /// </summary>
         unsafe public Boolean m_bExemptHardToBorrow { get { return m_pItem->m_bExemptHardToBorrow; } set { m_pItem->m_bExemptHardToBorrow = value; } }
-        unsafe public string m_strClearId { get { return new string(Module1.getCStringBuffer(&(m_pItem->m_szClearId))); } }
-        unsafe public string m_strBoGroupId { get { return new string(Module1.getCStringBuffer(&(m_pItem->m_szBoGroupId))); } }
-        unsafe public string m_strAggregateId { get { return new string(Module1.getCStringBuffer(&(m_pItem->m_szAggregateId))); } }
+        unsafe public string m_strClearId { get { return new string(NativeMsg.GetStringBuffer(&(m_pItem->m_szClearId))); } }
+        unsafe public string m_strBoGroupId { get { return new string(NativeMsg.GetStringBuffer(&(m_pItem->m_szBoGroupId))); } }
+        unsafe public string m_strAggregateId { get { return new string(NativeMsg.GetStringBuffer(&(m_pItem->m_szAggregateId))); } }
         /// <summary>
         /// m_nFlags, m_nFlags2, m_nFlags3 and m_nFlags4 are bit words; test single bits with
         /// Utils.IsFlagSet.
         /// </summary>
         unsafe public Int32 m_nFlags { get { return m_pItem->m_nFlags; } set { m_pItem->m_nFlags = value; } }
         unsafe public SByte m_chLiteMode { get { return m_pItem->m_chLiteMode; } set { m_pItem->m_chLiteMode = value; } }
-        unsafe public string m_strCommName { get { return new string(Module1.getCStringBuffer(&(m_pItem->m_szCommName))); } }
+        unsafe public string m_strCommName { get { return new string(NativeMsg.GetStringBuffer(&(m_pItem->m_szCommName))); } }
         /// <summary>
         /// Equity commission settings; the m_fOptions fields below are the options counterparts
         /// with the same layout.
@@ -61,7 +61,7 @@ namespace PelveDex
         unsafe public Double m_fMax { get { return m_pItem->m_fMax; } set { m_pItem->m_fMax = value; } }
         unsafe public Double m_fAddition { get { return m_pItem->m_fAddition; } set { m_pItem->m_fAddition = value; } }
         unsafe public Boolean m_bPassThru { get { return m_pItem->m_bPassThru; } set { m_pItem->m_bPassThru = value; } }
-        unsafe public string m_strOptionsCommName { get { return new string(Module1.getCStringBuffer(&(m_pItem->m_szOptionsCommName))); } }
+        unsafe public string m_strOptionsCommName { get { return new string(NativeMsg.GetStringBuffer(&(m_pItem->m_szOptionsCommName))); } }
         /// <summary>
         /// Options commission fields mirror the equity ones above, field for field.
         /// </summary>
@@ -76,16 +76,16 @@ namespace PelveDex
         /// <summary>
         /// The user text fields are read-only here like every other string property.
         /// </summary>
-        unsafe public string m_strUser1 { get { return new string(Module1.getCStringBuffer(&(m_pItem->m_szUser1))); } }
-        unsafe public string m_strUser2 { get { return new string(Module1.getCStringBuffer(&(m_pItem->m_szUser2))); } }
-        unsafe public string m_strUser3 { get { return new string(Module1.getCStringBuffer(&(m_pItem->m_szUser3))); } }
-        unsafe public string m_strUser4 { get { return new string(Module1.getCStringBuffer(&(m_pItem->m_szUser4))); } }
-        unsafe public string m_strUser5 { get { return new string(Module1.getCStringBuffer(&(m_pItem->m_szUser5))); } }
+        unsafe public string m_strUser1 { get { return new string(NativeMsg.GetStringBuffer(&(m_pItem->m_szUser1))); } }
+        unsafe public string m_strUser2 { get { return new string(NativeMsg.GetStringBuffer(&(m_pItem->m_szUser2))); } }
+        unsafe public string m_strUser3 { get { return new string(NativeMsg.GetStringBuffer(&(m_pItem->m_szUser3))); } }
+        unsafe public string m_strUser4 { get { return new string(NativeMsg.GetStringBuffer(&(m_pItem->m_szUser4))); } }
+        unsafe public string m_strUser5 { get { return new string(NativeMsg.GetStringBuffer(&(m_pItem->m_szUser5))); } }
         unsafe public Double m_fEquity { get { return m_pItem->m_fEquity; } set { m_pItem->m_fEquity = value; } }
         unsafe public SByte m_chInstrument { get { return m_pItem->m_chInstrument; } set { m_pItem->m_chInstrument = value; } }
-        unsafe public string m_strUpdateTime { get { return new string(Module1.getCStringBuffer(&(m_pItem->m_szUpdateTime))); } }
-        unsafe public string m_strUpdatePid { get { return new string(Module1.getCStringBuffer(&(m_pItem->m_szUpdatePid))); } }
-        unsafe public string m_strUpdateIp { get { return new string(Module1.getCStringBuffer(&(m_pItem->m_szUpdateIp))); } }
+        unsafe public string m_strUpdateTime { get { return new string(NativeMsg.GetStringBuffer(&(m_pItem->m_szUpdateTime))); } }
+        unsafe public string m_strUpdatePid { get { return new string(NativeMsg.GetStringBuffer(&(m_pItem->m_szUpdatePid))); } }
+        unsafe public string m_strUpdateIp { get { return new string(NativeMsg.GetStringBuffer(&(m_pItem->m_szUpdateIp))); } }
         unsafe public Int32 m_nSeqNo { get { return m_pItem->m_nSeqNo; } set { m_pItem->m_nSeqNo = value; } }
         /// <summary>
         /// Loss limits each come as a pair, a full value and a Lite value, each with its own action
@@ -98,7 +98,7 @@ namespace PelveDex
         unsafe public SByte m_chMinBalAction { get { return m_pItem->m_chMinBalAction; } set { m_pItem->m_chMinBalAction = value; } }
         unsafe public Int32 m_nStatus { get { return m_pItem->m_nStatus; } set { m_pItem->m_nStatus = value; } }
         unsafe public Int32 m_nFlags2 { get { return m_pItem->m_nFlags2; } set { m_pItem->m_nFlags2 = value; } }
-        unsafe public string m_strNotes { get { return new string(Module1.getCStringBuffer(&(m_pItem->m_szNotes))); } }
+        unsafe public string m_strNotes { get { return new string(NativeMsg.GetStringBuffer(&(m_pItem->m_szNotes))); } }
         /// <summary>
         /// Buying power inputs; the day and night values are stored separately and no property
         /// combines them.
@@ -120,7 +120,7 @@ namespace PelveDex
         /// </summary>
         unsafe public Int32 m_nLmpThreshold { get { return m_pItem->m_nLmpThreshold; } set { m_pItem->m_nLmpThreshold = value; } }
         unsafe public Int32 m_nLmpPercent { get { return m_pItem->m_nLmpPercent; } set { m_pItem->m_nLmpPercent = value; } }
-        unsafe public string m_strBaseCurrency { get { return new string(Module1.getCStringBuffer(&(m_pItem->m_szBaseCurrency))); } }
+        unsafe public string m_strBaseCurrency { get { return new string(NativeMsg.GetStringBuffer(&(m_pItem->m_szBaseCurrency))); } }
         unsafe public Double m_fMinSymPrice { get { return m_pItem->m_fMinSymPrice; } set { m_pItem->m_fMinSymPrice = value; } }
         unsafe public Double m_fMaxSymPrice { get { return m_pItem->m_fMaxSymPrice; } set { m_pItem->m_fMaxSymPrice = value; } }
         /// <summary>

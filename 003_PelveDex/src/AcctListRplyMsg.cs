@@ -50,7 +50,7 @@ namespace PelveDex
         {
             get
             {
-                return new string(Module1.getCStringBuffer(&(m_pMsg->m_szStation)));
+                return new string(NativeMsg.GetStringBuffer(&(m_pMsg->m_szStation)));
             }
         }
 

@@ -31,14 +31,14 @@ namespace PelveDex
 				// Each string getter builds a new managed String from the native character buffer
 				// on every call, so later changes to the buffer do not alter strings already
 				// returned.
-				return new String(ElledorMessage.GetCString(&m_pMsg->m_strPid[0]));
+				return new String(NativeMsg.GetStringBuffer(&m_pMsg->m_strPid[0]));
 			}
 		}
 		unsafe public String m_strPassword
 		{
 			get
 			{
-				return new String(ElledorMessage.GetCString(&m_pMsg->m_strPassword[0]));
+				return new String(NativeMsg.GetStringBuffer(&m_pMsg->m_strPassword[0]));
 			}
 		}
 		unsafe public int m_nProcessType
@@ -56,14 +56,14 @@ namespace PelveDex
 		{
 			get
 			{
-				return new String(ElledorMessage.GetCString(&m_pMsg->m_strLocalHostName[0]));
+				return new String(NativeMsg.GetStringBuffer(&m_pMsg->m_strLocalHostName[0]));
 			}
 		}
 		unsafe public String m_strLocalIp
 		{
 			get
 			{
-				return new String(ElledorMessage.GetCString(&m_pMsg->m_strLocalIp[0]));
+				return new String(NativeMsg.GetStringBuffer(&m_pMsg->m_strLocalIp[0]));
 			}
 		}
 		unsafe public int m_nLocalPort
@@ -109,7 +109,7 @@ namespace PelveDex
 		{
 			get
 			{
-				return new String(ElledorMessage.GetCString(&m_pMsg->m_strServerTime[0]));
+				return new String(NativeMsg.GetStringBuffer(&m_pMsg->m_strServerTime[0]));
 			}
 		}
 
@@ -117,28 +117,28 @@ namespace PelveDex
 		{
 			get
 			{
-				return new String(ElledorMessage.GetCString(&m_pMsg->m_strPriorTradingDate[0]));
+				return new String(NativeMsg.GetStringBuffer(&m_pMsg->m_strPriorTradingDate[0]));
 			}
 		}
 		unsafe public String m_strLicenseWarning
 		{
 			get
 			{
-				return new String(ElledorMessage.GetCString(&m_pMsg->m_strLicenseWarning[0]));
+				return new String(NativeMsg.GetStringBuffer(&m_pMsg->m_strLicenseWarning[0]));
 			}
 		}
 		unsafe public String m_strMarketOpenTime
 		{
 			get
 			{
-				return new String(ElledorMessage.GetCString(&m_pMsg->m_strMarketOpenTime[0]));
+				return new String(NativeMsg.GetStringBuffer(&m_pMsg->m_strMarketOpenTime[0]));
 			}
 		}
 		unsafe public String m_strMarketCloseTime
 		{
 			get
 			{
-				return new String(ElledorMessage.GetCString(&m_pMsg->m_strMarketCloseTime[0]));
+				return new String(NativeMsg.GetStringBuffer(&m_pMsg->m_strMarketCloseTime[0]));
 			}
 		}
 		unsafe public int m_nFlags
@@ -177,7 +177,7 @@ namespace PelveDex
 		{
 			get
 			{
-				return new String(ElledorMessage.GetCString(&m_pMsg->m_strText[0]));
+				return new String(NativeMsg.GetStringBuffer(&m_pMsg->m_strText[0]));
 			}
 		}
 
@@ -185,7 +185,7 @@ namespace PelveDex
 		{
 			get
 			{
-				return new String(ElledorMessage.GetCString(&m_pMsg->m_strSettlementDate[0]));
+				return new String(NativeMsg.GetStringBuffer(&m_pMsg->m_strSettlementDate[0]));
 			}
 		}
 

@@ -27,7 +27,7 @@ namespace PelveDex
 		{
 			get
 			{
-				return new String(ElledorMessage.GetCString(&m_pMsg->m_strStation[0]));
+				return new String(NativeMsg.GetStringBuffer(&m_pMsg->m_strStation[0]));
 			}
 		}
 		#endregion wrapper properties

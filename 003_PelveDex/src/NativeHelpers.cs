@@ -113,9 +113,6 @@ namespace PelveDex
     /// </summary>
     public static unsafe class Module1
     {
-        public static sbyte* getCStringBuffer(void* p) { return NativeMsg.GetStringBuffer(p); }
-        public static sbyte* get_char_string(void* p) { return NativeMsg.GetStringBuffer(p); }
-        public static sbyte* CStringToPointer(void* p) { return NativeMsg.GetStringBuffer(p); }
         public static CAcctGroupIdItem* getFirstAcctGroupIdItem(CAcctListRplyMsg* p) { return (CAcctGroupIdItem*)NativeList.First(&p->m_AcctGroupIdItems); }
         public static CAcctGroupIdItem* getNextAcctGroupIdItem(CAcctListRplyMsg* p) { return (CAcctGroupIdItem*)NativeList.Next(&p->m_AcctGroupIdItems); }
         public static CAcctItem* getFirstAcctItem(CAcctRplyMsg* p) { return (CAcctItem*)NativeList.First(&p->m_AcctItems); }
@@ -156,7 +153,6 @@ namespace IntImath
         /// <summary>Detach copies into ElledorMessage.malloc memory.</summary>
         public static readonly ushort FLAG_NATIVE_MEMORY = 0x0004;
 
-        public static sbyte* GetCString(sbyte* p) { return NativeMsg.GetStringBuffer(p); }
         public static void* malloc(int cb) { return NativeMsg.Alloc(cb); }
         public static void free(void* p) { NativeMsg.Free(p); }
         public static COrderUpdateItem* GetFirstOrderUpdateItem(COrderListRplyMsg* p) { return (COrderUpdateItem*)NativeList.First(&p->m_OrderUpdateItems); }

@@ -43,14 +43,14 @@ namespace PelveDex
 			{
 				// Every string getter copies the native buffer into a new managed String, so the
 				// returned string does not change if the item changes later.
-				return new String(ElledorMessage.GetCString(&m_pItem->m_strStation[0]));
+				return new String(NativeMsg.GetStringBuffer(&m_pItem->m_strStation[0]));
 			}
 		}
 		unsafe public String m_strAcct
 		{
 			get
 			{
-				return new String(ElledorMessage.GetCString(&m_pItem->m_strAcct[0]));
+				return new String(NativeMsg.GetStringBuffer(&m_pItem->m_strAcct[0]));
 			}
 		}
 		unsafe public int m_nSeqNo
@@ -68,28 +68,28 @@ namespace PelveDex
 		{
 			get
 			{
-				return new String(ElledorMessage.GetCString(&m_pItem->m_strClOrdId[0]));
+				return new String(NativeMsg.GetStringBuffer(&m_pItem->m_strClOrdId[0]));
 			}
 		}
 		unsafe public String m_strExchClOrdId
 		{
 			get
 			{
-				return new String(ElledorMessage.GetCString(&m_pItem->m_strExchClOrdId[0]));
+				return new String(NativeMsg.GetStringBuffer(&m_pItem->m_strExchClOrdId[0]));
 			}
 		}
 		unsafe public String m_strExchOrderId
 		{
 			get
 			{
-				return new String(ElledorMessage.GetCString(&m_pItem->m_strExchOrderId[0]));
+				return new String(NativeMsg.GetStringBuffer(&m_pItem->m_strExchOrderId[0]));
 			}
 		}
 		unsafe public String m_strExchOrderId2
 		{
 			get
 			{
-				return new String(ElledorMessage.GetCString(&m_pItem->m_strExchOrderId2[0]));
+				return new String(NativeMsg.GetStringBuffer(&m_pItem->m_strExchOrderId2[0]));
 			}
 		}
 		unsafe public sbyte m_chSide
@@ -162,7 +162,7 @@ namespace PelveDex
 		{
 			get
 			{
-				return new String(ElledorMessage.GetCString(&m_pItem->m_strSym[0]));
+				return new String(NativeMsg.GetStringBuffer(&m_pItem->m_strSym[0]));
 			}
 		}
 		unsafe public sbyte m_chListingExch
@@ -246,21 +246,21 @@ namespace PelveDex
 		{
 			get
 			{
-				return new String(ElledorMessage.GetCString(&m_pItem->m_strExecInst[0]));
+				return new String(NativeMsg.GetStringBuffer(&m_pItem->m_strExecInst[0]));
 			}
 		}
 		unsafe public String m_strDest
 		{
 			get
 			{
-				return new String(ElledorMessage.GetCString(&m_pItem->m_strDest[0]));
+				return new String(NativeMsg.GetStringBuffer(&m_pItem->m_strDest[0]));
 			}
 		}
 		unsafe public String m_strExecBroker
 		{
 			get
 			{
-				return new String(ElledorMessage.GetCString(&m_pItem->m_strExecBroker[0]));
+				return new String(NativeMsg.GetStringBuffer(&m_pItem->m_strExecBroker[0]));
 			}
 		}
 		unsafe public int m_nStatus
@@ -300,14 +300,14 @@ namespace PelveDex
 		{
 			get
 			{
-				return new String(ElledorMessage.GetCString(&m_pItem->m_strOrderTime[0]));
+				return new String(NativeMsg.GetStringBuffer(&m_pItem->m_strOrderTime[0]));
 			}
 		}
 		unsafe public String m_strUpdateTime
 		{
 			get
 			{
-				return new String(ElledorMessage.GetCString(&m_pItem->m_strUpdateTime[0]));
+				return new String(NativeMsg.GetStringBuffer(&m_pItem->m_strUpdateTime[0]));
 			}
 		}
 		unsafe public sbyte m_chSource
@@ -402,35 +402,35 @@ namespace PelveDex
 		{
 			get
 			{
-				return new String(ElledorMessage.GetCString(&m_pItem->m_strTempId[0]));
+				return new String(NativeMsg.GetStringBuffer(&m_pItem->m_strTempId[0]));
 			}
 		}
 		unsafe public String m_strCommName
 		{
 			get
 			{
-				return new String(ElledorMessage.GetCString(&m_pItem->m_strCommName[0]));
+				return new String(NativeMsg.GetStringBuffer(&m_pItem->m_strCommName[0]));
 			}
 		}
 		unsafe public String m_strOrderCreator
 		{
 			get
 			{
-				return new String(ElledorMessage.GetCString(&m_pItem->m_strOrderCreator[0]));
+				return new String(NativeMsg.GetStringBuffer(&m_pItem->m_strOrderCreator[0]));
 			}
 		}
 		unsafe public String m_strGoodTilDate
 		{
 			get
 			{
-				return new String(ElledorMessage.GetCString(&m_pItem->m_strGoodTilDate[0]));
+				return new String(NativeMsg.GetStringBuffer(&m_pItem->m_strGoodTilDate[0]));
 			}
 		}
 		unsafe public String m_strBatchId
 		{
 			get
 			{
-				return new String(ElledorMessage.GetCString(&m_pItem->m_strBatchId[0]));
+				return new String(NativeMsg.GetStringBuffer(&m_pItem->m_strBatchId[0]));
 			}
 		}
 		unsafe public int m_nParentRecordId
@@ -459,7 +459,7 @@ namespace PelveDex
 		{
 			get
 			{
-				return new String(ElledorMessage.GetCString(&m_pItem->m_strUser[0]));
+				return new String(NativeMsg.GetStringBuffer(&m_pItem->m_strUser[0]));
 			}
 		}
 		unsafe public double m_fTrailAmt
@@ -510,28 +510,28 @@ namespace PelveDex
 		{
 			get
 			{
-				return new String(ElledorMessage.GetCString(&m_pItem->m_strLocateBroker[0]));
+				return new String(NativeMsg.GetStringBuffer(&m_pItem->m_strLocateBroker[0]));
 			}
 		}
 		unsafe public String m_strOrderRcvdTime
 		{
 			get
 			{
-				return new String(ElledorMessage.GetCString(&m_pItem->m_strOrderRcvdTime[0]));
+				return new String(NativeMsg.GetStringBuffer(&m_pItem->m_strOrderRcvdTime[0]));
 			}
 		}
 		unsafe public String m_strGiveup
 		{
 			get
 			{
-				return new String(ElledorMessage.GetCString(&m_pItem->m_strGiveup[0]));
+				return new String(NativeMsg.GetStringBuffer(&m_pItem->m_strGiveup[0]));
 			}
 		}
 		unsafe public String m_strBasketName
 		{
 			get
 			{
-				return new String(ElledorMessage.GetCString(&m_pItem->m_strBasketName[0]));
+				return new String(NativeMsg.GetStringBuffer(&m_pItem->m_strBasketName[0]));
 			}
 		}
 		unsafe public int m_nBasketRecordId
@@ -593,7 +593,7 @@ namespace PelveDex
 		{
 			get
 			{
-				return new String(ElledorMessage.GetCString(&m_pItem->m_strBoAcct[0]));
+				return new String(NativeMsg.GetStringBuffer(&m_pItem->m_strBoAcct[0]));
 			}
 		}
 		unsafe public int m_nOcoId
@@ -611,7 +611,7 @@ namespace PelveDex
 		{
 			get
 			{
-				return new String(ElledorMessage.GetCString(&m_pItem->m_strSenderPid[0]));
+				return new String(NativeMsg.GetStringBuffer(&m_pItem->m_strSenderPid[0]));
 			}
 		}
 		unsafe public int m_nOfferQty
@@ -640,21 +640,21 @@ namespace PelveDex
 		{
 			get
 			{
-				return new String(ElledorMessage.GetCString(&m_pItem->m_strStrategy[0]));
+				return new String(NativeMsg.GetStringBuffer(&m_pItem->m_strStrategy[0]));
 			}
 		}
 		unsafe public String m_strStartTime
 		{
 			get
 			{
-				return new String(ElledorMessage.GetCString(&m_pItem->m_strStartTime[0]));
+				return new String(NativeMsg.GetStringBuffer(&m_pItem->m_strStartTime[0]));
 			}
 		}
 		unsafe public String m_strEndTime
 		{
 			get
 			{
-				return new String(ElledorMessage.GetCString(&m_pItem->m_strEndTime[0]));
+				return new String(NativeMsg.GetStringBuffer(&m_pItem->m_strEndTime[0]));
 			}
 		}
 		unsafe public int m_nDuration
@@ -771,7 +771,7 @@ namespace PelveDex
 		{
 			get
 			{
-				return new String(ElledorMessage.GetCString(&m_pItem->m_strPairId[0]));
+				return new String(NativeMsg.GetStringBuffer(&m_pItem->m_strPairId[0]));
 			}
 		}
 		unsafe public int m_nIgnorePrintsSize
@@ -888,7 +888,7 @@ namespace PelveDex
 		{
 			get
 			{
-				return new String(ElledorMessage.GetCString(&m_pItem->m_strPriceType[0]));
+				return new String(NativeMsg.GetStringBuffer(&m_pItem->m_strPriceType[0]));
 			}
 		}
 		unsafe public double m_fReactPrice
@@ -917,7 +917,7 @@ namespace PelveDex
 		{
 			get
 			{
-				return new String(ElledorMessage.GetCString(&m_pItem->m_strSorPreference[0]));
+				return new String(NativeMsg.GetStringBuffer(&m_pItem->m_strSorPreference[0]));
 			}
 		}
 		unsafe public double m_fMaxHighPctDeviation
@@ -1036,21 +1036,21 @@ namespace PelveDex
 		{
 			get
 			{
-				return new String(ElledorMessage.GetCString(&m_pItem->m_strRiskFactor[0]));
+				return new String(NativeMsg.GetStringBuffer(&m_pItem->m_strRiskFactor[0]));
 			}
 		}
 		unsafe public String m_strUnderlying
 		{
 			get
 			{
-				return new String(ElledorMessage.GetCString(&m_pItem->m_strUnderlying[0]));
+				return new String(NativeMsg.GetStringBuffer(&m_pItem->m_strUnderlying[0]));
 			}
 		}
 		unsafe public String m_strMaturity
 		{
 			get
 			{
-				return new String(ElledorMessage.GetCString(&m_pItem->m_strMaturity[0]));
+				return new String(NativeMsg.GetStringBuffer(&m_pItem->m_strMaturity[0]));
 			}
 		}
 		unsafe public double m_fStrikePrice
@@ -1112,28 +1112,28 @@ namespace PelveDex
 		{
 			get
 			{
-				return new String(ElledorMessage.GetCString(&m_pItem->m_strSpreadId[0]));
+				return new String(NativeMsg.GetStringBuffer(&m_pItem->m_strSpreadId[0]));
 			}
 		}
 		unsafe public String m_strCurrency
 		{
 			get
 			{
-				return new String(ElledorMessage.GetCString(&m_pItem->m_strCurrency[0]));
+				return new String(NativeMsg.GetStringBuffer(&m_pItem->m_strCurrency[0]));
 			}
 		}
 		unsafe public String m_strSettCurrency
 		{
 			get
 			{
-				return new String(ElledorMessage.GetCString(&m_pItem->m_strSettCurrency[0]));
+				return new String(NativeMsg.GetStringBuffer(&m_pItem->m_strSettCurrency[0]));
 			}
 		}
 		unsafe public String m_strFutSettDate
 		{
 			get
 			{
-				return new String(ElledorMessage.GetCString(&m_pItem->m_strFutSettDate[0]));
+				return new String(NativeMsg.GetStringBuffer(&m_pItem->m_strFutSettDate[0]));
 			}
 		}
 		#endregion wrapper properties
@@ -1202,7 +1202,7 @@ namespace PelveDex
 		{
 			get
 			{
-				return new String(ElledorMessage.GetCString(&m_pMsg->m_strStation[0]));
+				return new String(NativeMsg.GetStringBuffer(&m_pMsg->m_strStation[0]));
 			}
 		}
 		unsafe public sbyte m_chRqstType
@@ -1242,7 +1242,7 @@ namespace PelveDex
 		{
 			get
 			{
-				return new String(ElledorMessage.GetCString(&m_pMsg->m_strFileName[0]));
+				return new String(NativeMsg.GetStringBuffer(&m_pMsg->m_strFileName[0]));
 			}
 		}
 		unsafe public int m_nDbsNo

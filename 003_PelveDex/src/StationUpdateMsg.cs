@@ -30,13 +30,13 @@ namespace PelveDex
 		/// String properties copy the native characters into a new managed string on every read;
 		/// they have no setter, so these fields cannot be changed from this side.
 		/// </summary>
-		public String m_strStation { get { return new String(Module1.get_char_string(&(m_pMsg->m_achStation))); } }
-		public String m_strDescription { get { return new String(Module1.get_char_string(&(m_pMsg->m_achDescription))); } }
-		unsafe public String m_strServerId { get { return new String(Module1.get_char_string(&(m_pMsg->m_achServerId))); } }
+		public String m_strStation { get { return new String(NativeMsg.GetStringBuffer(&(m_pMsg->m_achStation))); } }
+		public String m_strDescription { get { return new String(NativeMsg.GetStringBuffer(&(m_pMsg->m_achDescription))); } }
+		unsafe public String m_strServerId { get { return new String(NativeMsg.GetStringBuffer(&(m_pMsg->m_achServerId))); } }
 		public sbyte m_chTraderType { get { return m_pMsg->m_chTraderType; } set { m_pMsg->m_chTraderType = value; } }
 		public sbyte m_chStationType { get { return m_pMsg->m_chStationType; } set { m_pMsg->m_chStationType = value; } }
 		public bool m_bAllowAcctMaint { get { return m_pMsg->m_bAllowAcctMaint; } set { m_pMsg->m_bAllowAcctMaint = value; } }
-		public String m_strPassword { get { return new String(Module1.get_char_string(&(m_pMsg->m_achPassword))); } }
+		public String m_strPassword { get { return new String(NativeMsg.GetStringBuffer(&(m_pMsg->m_achPassword))); } }
 		public int m_nShareLimit { get { return m_pMsg->m_nShareLimit; } set { m_pMsg->m_nShareLimit = value; } }
 		public double m_fDollarLimit { get { return m_pMsg->m_fDollarLimit; } set { m_pMsg->m_fDollarLimit = value; } }
 		public int m_nStatus { get { return m_pMsg->m_nStatus; } set { m_pMsg->m_nStatus = value; } }
@@ -76,9 +76,9 @@ namespace PelveDex
 		public int m_nFeatures7 { get { return m_pMsg->m_nFeatures7; } set { m_pMsg->m_nFeatures7 = value; } }
 		public int m_nFeatures8 { get { return m_pMsg->m_nFeatures8; } set { m_pMsg->m_nFeatures8 = value; } }
 		public bool m_bChart { get { return m_pMsg->m_bChart; } set { m_pMsg->m_bChart = value; } }
-		public String m_strExpireDate { get { return new String(Module1.get_char_string(&(m_pMsg->m_achExpireDate))); } }
-		public String m_strExpireDateLite { get { return new String(Module1.get_char_string(&(m_pMsg->m_achExpireDateLite))); } }
-		public String m_strExpireDateScanner { get { return new String(Module1.get_char_string(&(m_pMsg->m_achExpireDateScanner))); } }
+		public String m_strExpireDate { get { return new String(NativeMsg.GetStringBuffer(&(m_pMsg->m_achExpireDate))); } }
+		public String m_strExpireDateLite { get { return new String(NativeMsg.GetStringBuffer(&(m_pMsg->m_achExpireDateLite))); } }
+		public String m_strExpireDateScanner { get { return new String(NativeMsg.GetStringBuffer(&(m_pMsg->m_achExpireDateScanner))); } }
 		public bool m_bNoAcct { get { return m_pMsg->m_bNoAcct; } set { m_pMsg->m_bNoAcct = value; } }
 		public bool m_bNoStation { get { return m_pMsg->m_bNoStation; } set { m_pMsg->m_bNoStation = value; } }
 		public bool m_bNoDest { get { return m_pMsg->m_bNoDest; } set { m_pMsg->m_bNoDest = value; } }
@@ -97,29 +97,29 @@ namespace PelveDex
 		public int m_nFeaturesMask6 { get { return m_pMsg->m_nFeaturesMask6; } set { m_pMsg->m_nFeaturesMask6 = value; } }
 		public int m_nFeaturesMask7 { get { return m_pMsg->m_nFeaturesMask7; } set { m_pMsg->m_nFeaturesMask7 = value; } }
 		public int m_nFeaturesMask8 { get { return m_pMsg->m_nFeaturesMask8; } set { m_pMsg->m_nFeaturesMask8 = value; } }
-		public String m_strNotes { get { return new String(Module1.get_char_string(&(m_pMsg->m_achNotes))); } }
+		public String m_strNotes { get { return new String(NativeMsg.GetStringBuffer(&(m_pMsg->m_achNotes))); } }
 		public int m_nSymbolLimit { get { return m_pMsg->m_nSymbolLimit; } set { m_pMsg->m_nSymbolLimit = value; } }
 		public int m_nSymbolLimitLite { get { return m_pMsg->m_nSymbolLimitLite; } set { m_pMsg->m_nSymbolLimitLite = value; } }
-		public String m_strFirm { get { return new String(Module1.get_char_string(&(m_pMsg->m_achFirm))); } }
-		public String m_strFirm2 { get { return new String(Module1.get_char_string(&(m_pMsg->m_achFirm2))); } }
-		public String m_strFirm3 { get { return new String(Module1.get_char_string(&(m_pMsg->m_achFirm3))); } }
-		public String m_strFirm4 { get { return new String(Module1.get_char_string(&(m_pMsg->m_achFirm4))); } }
-		public String m_strFirm5 { get { return new String(Module1.get_char_string(&(m_pMsg->m_achFirm5))); } }
-		public String m_strLargeTraderId { get { return new String(Module1.get_char_string(&(m_pMsg->m_achLargeTraderId))); } }
+		public String m_strFirm { get { return new String(NativeMsg.GetStringBuffer(&(m_pMsg->m_achFirm))); } }
+		public String m_strFirm2 { get { return new String(NativeMsg.GetStringBuffer(&(m_pMsg->m_achFirm2))); } }
+		public String m_strFirm3 { get { return new String(NativeMsg.GetStringBuffer(&(m_pMsg->m_achFirm3))); } }
+		public String m_strFirm4 { get { return new String(NativeMsg.GetStringBuffer(&(m_pMsg->m_achFirm4))); } }
+		public String m_strFirm5 { get { return new String(NativeMsg.GetStringBuffer(&(m_pMsg->m_achFirm5))); } }
+		public String m_strLargeTraderId { get { return new String(NativeMsg.GetStringBuffer(&(m_pMsg->m_achLargeTraderId))); } }
 		public int m_nMaxWndPerType { get { return m_pMsg->m_nMaxWndPerType; } set { m_pMsg->m_nMaxWndPerType = value; } }
 		public sbyte m_chTaxCode { get { return m_pMsg->m_chTaxCode; } set { m_pMsg->m_chTaxCode = value; } }
-		public String m_strName { get { return new String(Module1.get_char_string(&(m_pMsg->m_achName))); } }
-		public String m_strEmail { get { return new String(Module1.get_char_string(&(m_pMsg->m_achEmail))); } }
-		public String m_strCity { get { return new String(Module1.get_char_string(&(m_pMsg->m_achCity))); } }
-		public String m_strState { get { return new String(Module1.get_char_string(&(m_pMsg->m_achState))); } }
-		public String m_strCountry { get { return new String(Module1.get_char_string(&(m_pMsg->m_achCountry))); } }
+		public String m_strName { get { return new String(NativeMsg.GetStringBuffer(&(m_pMsg->m_achName))); } }
+		public String m_strEmail { get { return new String(NativeMsg.GetStringBuffer(&(m_pMsg->m_achEmail))); } }
+		public String m_strCity { get { return new String(NativeMsg.GetStringBuffer(&(m_pMsg->m_achCity))); } }
+		public String m_strState { get { return new String(NativeMsg.GetStringBuffer(&(m_pMsg->m_achState))); } }
+		public String m_strCountry { get { return new String(NativeMsg.GetStringBuffer(&(m_pMsg->m_achCountry))); } }
 		public int m_nRegionFlags { get { return m_pMsg->m_nRegionFlags; } set { m_pMsg->m_nRegionFlags = value; } }
 		public int m_nRegionFlagsMask { get { return m_pMsg->m_nRegionFlagsMask; } set { m_pMsg->m_nRegionFlagsMask = value; } }
-		public String m_strUser1 { get { return new String(Module1.get_char_string(&(m_pMsg->m_achUser1))); } }
-		public String m_strUser2 { get { return new String(Module1.get_char_string(&(m_pMsg->m_achUser2))); } }
-		public String m_strUser3 { get { return new String(Module1.get_char_string(&(m_pMsg->m_achUser3))); } }
-		public String m_strUser4 { get { return new String(Module1.get_char_string(&(m_pMsg->m_achUser4))); } }
-		public String m_strUser5 { get { return new String(Module1.get_char_string(&(m_pMsg->m_achUser5))); } }
+		public String m_strUser1 { get { return new String(NativeMsg.GetStringBuffer(&(m_pMsg->m_achUser1))); } }
+		public String m_strUser2 { get { return new String(NativeMsg.GetStringBuffer(&(m_pMsg->m_achUser2))); } }
+		public String m_strUser3 { get { return new String(NativeMsg.GetStringBuffer(&(m_pMsg->m_achUser3))); } }
+		public String m_strUser4 { get { return new String(NativeMsg.GetStringBuffer(&(m_pMsg->m_achUser4))); } }
+		public String m_strUser5 { get { return new String(NativeMsg.GetStringBuffer(&(m_pMsg->m_achUser5))); } }
 
 		/// <summary>
 		/// Private helper that only runs FreeMsg; it is called from the protected override so
@@ -169,36 +169,36 @@ namespace PelveDex
 		/// reading any field.
 		/// </summary>
 		public sbyte m_chInstrument { get { return m_pItem->m_chInstrument; } set { m_pItem->m_chInstrument = value; } }
-		public String m_strStation { get { return new String(Module1.get_char_string(&(m_pItem->m_achStation))); } }
-		public String m_strAcct { get { return new String(Module1.get_char_string(&(m_pItem->m_achAcct))); } }
+		public String m_strStation { get { return new String(NativeMsg.GetStringBuffer(&(m_pItem->m_achStation))); } }
+		public String m_strAcct { get { return new String(NativeMsg.GetStringBuffer(&(m_pItem->m_achAcct))); } }
 		public int m_nSeqNo { get { return m_pItem->m_nSeqNo; } set { m_pItem->m_nSeqNo = value; } }
-		public String m_strClOrdId { get { return new String(Module1.get_char_string(&(m_pItem->m_achClOrdId))); } }
-		public String m_strExchClOrdId { get { return new String(Module1.get_char_string(&(m_pItem->m_achExchClOrdId))); } }
-		public String m_strExchOrderId { get { return new String(Module1.get_char_string(&(m_pItem->m_achExchOrderId))); } }
-		public String m_strExchOrderId2 { get { return new String(Module1.get_char_string(&(m_pItem->m_achExchOrderId2))); } }
-		public String m_strExchExecId { get { return new String(Module1.get_char_string(&(m_pItem->m_achExchExecId))); } }
+		public String m_strClOrdId { get { return new String(NativeMsg.GetStringBuffer(&(m_pItem->m_achClOrdId))); } }
+		public String m_strExchClOrdId { get { return new String(NativeMsg.GetStringBuffer(&(m_pItem->m_achExchClOrdId))); } }
+		public String m_strExchOrderId { get { return new String(NativeMsg.GetStringBuffer(&(m_pItem->m_achExchOrderId))); } }
+		public String m_strExchOrderId2 { get { return new String(NativeMsg.GetStringBuffer(&(m_pItem->m_achExchOrderId2))); } }
+		public String m_strExchExecId { get { return new String(NativeMsg.GetStringBuffer(&(m_pItem->m_achExchExecId))); } }
 		public sbyte m_chSide { get { return m_pItem->m_chSide; } set { m_pItem->m_chSide = value; } }
 		public int m_nQty { get { return m_pItem->m_nQty; } set { m_pItem->m_nQty = value; } }
 		public int m_nLvsQty { get { return m_pItem->m_nLvsQty; } set { m_pItem->m_nLvsQty = value; } }
-		public String m_strSym { get { return new String(Module1.get_char_string(&(m_pItem->m_achSym))); } }
+		public String m_strSym { get { return new String(NativeMsg.GetStringBuffer(&(m_pItem->m_achSym))); } }
 		public double m_fExecPrice { get { return m_pItem->m_fExecPrice; } set { m_pItem->m_fExecPrice = value; } }
 		public double m_fLmtPrice { get { return m_pItem->m_fLmtPrice; } set { m_pItem->m_fLmtPrice = value; } }
 		public double m_fStpPrice { get { return m_pItem->m_fStpPrice; } set { m_pItem->m_fStpPrice = value; } }
 		public int m_nPriceType { get { return m_pItem->m_nPriceType; } set { m_pItem->m_nPriceType = value; } }
 		public sbyte m_chTif { get { return m_pItem->m_chTif; } set { m_pItem->m_chTif = value; } }
 		public int m_nTifSeconds { get { return m_pItem->m_nTifSeconds; } set { m_pItem->m_nTifSeconds = value; } }
-		public String m_strGoodTilDate { get { return new String(Module1.get_char_string(&(m_pItem->m_achGoodTilDate))); } }
-		public String m_strExecInst { get { return new String(Module1.get_char_string(&(m_pItem->m_achExecInst))); } }
+		public String m_strGoodTilDate { get { return new String(NativeMsg.GetStringBuffer(&(m_pItem->m_achGoodTilDate))); } }
+		public String m_strExecInst { get { return new String(NativeMsg.GetStringBuffer(&(m_pItem->m_achExecInst))); } }
 		public sbyte m_chAcctType { get { return m_pItem->m_chAcctType; } set { m_pItem->m_chAcctType = value; } }
-		public String m_strDest { get { return new String(Module1.get_char_string(&(m_pItem->m_achDest))); } }
-		public String m_strExecBroker { get { return new String(Module1.get_char_string(&(m_pItem->m_achExecBroker))); } }
-		public String m_strSpecialist { get { return new String(Module1.get_char_string(&(m_pItem->m_achSpecialist))); } }
-		public String m_strContra { get { return new String(Module1.get_char_string(&(m_pItem->m_achContra))); } }
+		public String m_strDest { get { return new String(NativeMsg.GetStringBuffer(&(m_pItem->m_achDest))); } }
+		public String m_strExecBroker { get { return new String(NativeMsg.GetStringBuffer(&(m_pItem->m_achExecBroker))); } }
+		public String m_strSpecialist { get { return new String(NativeMsg.GetStringBuffer(&(m_pItem->m_achSpecialist))); } }
+		public String m_strContra { get { return new String(NativeMsg.GetStringBuffer(&(m_pItem->m_achContra))); } }
 		public sbyte m_chSource { get { return m_pItem->m_chSource; } set { m_pItem->m_chSource = value; } }
 		public bool m_bPossDupe { get { return m_pItem->m_bPossDupe; } set { m_pItem->m_bPossDupe = value; } }
-		public String m_strOrderTime { get { return new String(Module1.get_char_string(&(m_pItem->m_achOrderTime))); } }
-		public String m_strTradeTime { get { return new String(Module1.get_char_string(&(m_pItem->m_achTradeTime))); } }
-		public String m_strUpdateTime { get { return new String(Module1.get_char_string(&(m_pItem->m_achUpdateTime))); } }
+		public String m_strOrderTime { get { return new String(NativeMsg.GetStringBuffer(&(m_pItem->m_achOrderTime))); } }
+		public String m_strTradeTime { get { return new String(NativeMsg.GetStringBuffer(&(m_pItem->m_achTradeTime))); } }
+		public String m_strUpdateTime { get { return new String(NativeMsg.GetStringBuffer(&(m_pItem->m_achUpdateTime))); } }
 		public int m_nOrderRecordId { get { return m_pItem->m_nOrderRecordId; } set { m_pItem->m_nOrderRecordId = value; } }
 		public int m_nRecordId { get { return m_pItem->m_nRecordId; } set { m_pItem->m_nRecordId = value; } }
 		public bool m_bClear { get { return m_pItem->m_bClear; } set { m_pItem->m_bClear = value; } }
@@ -210,39 +210,39 @@ namespace PelveDex
 		public double m_fPegDiff { get { return m_pItem->m_fPegDiff; } set { m_pItem->m_fPegDiff = value; } }
 		public sbyte m_chCommType { get { return m_pItem->m_chCommType; } set { m_pItem->m_chCommType = value; } }
 		public double m_fCommRate { get { return m_pItem->m_fCommRate; } set { m_pItem->m_fCommRate = value; } }
-		public String m_strCommName { get { return new String(Module1.get_char_string(&(m_pItem->m_achCommName))); } }
+		public String m_strCommName { get { return new String(NativeMsg.GetStringBuffer(&(m_pItem->m_achCommName))); } }
 		public bool m_bCoverPos { get { return m_pItem->m_bCoverPos; } set { m_pItem->m_bCoverPos = value; } }
 		public int m_nCoverQty { get { return m_pItem->m_nCoverQty; } set { m_pItem->m_nCoverQty = value; } }
-		public String m_strOrderCreator { get { return new String(Module1.get_char_string(&(m_pItem->m_achOrderCreator))); } }
+		public String m_strOrderCreator { get { return new String(NativeMsg.GetStringBuffer(&(m_pItem->m_achOrderCreator))); } }
 		public sbyte m_chLiquidity { get { return m_pItem->m_chLiquidity; } set { m_pItem->m_chLiquidity = value; } }
-		public String m_strNativeLiq { get { return new String(Module1.get_char_string(&(m_pItem->m_achNativeLiq))); } }
-		public String m_strEcnFlag { get { return new String(Module1.get_char_string(&(m_pItem->m_achEcnFlag))); } }
+		public String m_strNativeLiq { get { return new String(NativeMsg.GetStringBuffer(&(m_pItem->m_achNativeLiq))); } }
+		public String m_strEcnFlag { get { return new String(NativeMsg.GetStringBuffer(&(m_pItem->m_achEcnFlag))); } }
 		public double m_fEcnFee { get { return m_pItem->m_fEcnFee; } set { m_pItem->m_fEcnFee = value; } }
-		public String m_strBatchId { get { return new String(Module1.get_char_string(&(m_pItem->m_achBatchId))); } }
-		public String m_strStrategy { get { return new String(Module1.get_char_string(&(m_pItem->m_achStrategy))); } }
+		public String m_strBatchId { get { return new String(NativeMsg.GetStringBuffer(&(m_pItem->m_achBatchId))); } }
+		public String m_strStrategy { get { return new String(NativeMsg.GetStringBuffer(&(m_pItem->m_achStrategy))); } }
 		public int m_nAllocId { get { return m_pItem->m_nAllocId; } set { m_pItem->m_nAllocId = value; } }
-		public String m_strAcronym { get { return new String(Module1.get_char_string(&(m_pItem->m_achAcronym))); } }
+		public String m_strAcronym { get { return new String(NativeMsg.GetStringBuffer(&(m_pItem->m_achAcronym))); } }
 		public int m_nFlags2 { get { return m_pItem->m_nFlags2; } set { m_pItem->m_nFlags2 = value; } }
-		public String m_strLocateBroker { get { return new String(Module1.get_char_string(&(m_pItem->m_achLocateBroker))); } }
-		public String m_strGiveup { get { return new String(Module1.get_char_string(&(m_pItem->m_achGiveup))); } }
-		public String m_strBasketName { get { return new String(Module1.get_char_string(&(m_pItem->m_achBasketName))); } }
+		public String m_strLocateBroker { get { return new String(NativeMsg.GetStringBuffer(&(m_pItem->m_achLocateBroker))); } }
+		public String m_strGiveup { get { return new String(NativeMsg.GetStringBuffer(&(m_pItem->m_achGiveup))); } }
+		public String m_strBasketName { get { return new String(NativeMsg.GetStringBuffer(&(m_pItem->m_achBasketName))); } }
 		public int m_nBasketRecordId { get { return m_pItem->m_nBasketRecordId; } set { m_pItem->m_nBasketRecordId = value; } }
-		public String m_strUser1 { get { return new String(Module1.get_char_string(&(m_pItem->m_achUser1))); } }
-		public String m_strUser2 { get { return new String(Module1.get_char_string(&(m_pItem->m_achUser2))); } }
-		public String m_strUser3 { get { return new String(Module1.get_char_string(&(m_pItem->m_achUser3))); } }
-		public String m_strUser4 { get { return new String(Module1.get_char_string(&(m_pItem->m_achUser4))); } }
-		public String m_strUser5 { get { return new String(Module1.get_char_string(&(m_pItem->m_achUser5))); } }
-		public String m_strLastMkt { get { return new String(Module1.get_char_string(&(m_pItem->m_achLastMkt))); } }
-		public String m_strUnderlying { get { return new String(Module1.get_char_string(&(m_pItem->m_achUnderlying))); } }
-		public String m_strMaturity { get { return new String(Module1.get_char_string(&(m_pItem->m_achMaturity))); } }
+		public String m_strUser1 { get { return new String(NativeMsg.GetStringBuffer(&(m_pItem->m_achUser1))); } }
+		public String m_strUser2 { get { return new String(NativeMsg.GetStringBuffer(&(m_pItem->m_achUser2))); } }
+		public String m_strUser3 { get { return new String(NativeMsg.GetStringBuffer(&(m_pItem->m_achUser3))); } }
+		public String m_strUser4 { get { return new String(NativeMsg.GetStringBuffer(&(m_pItem->m_achUser4))); } }
+		public String m_strUser5 { get { return new String(NativeMsg.GetStringBuffer(&(m_pItem->m_achUser5))); } }
+		public String m_strLastMkt { get { return new String(NativeMsg.GetStringBuffer(&(m_pItem->m_achLastMkt))); } }
+		public String m_strUnderlying { get { return new String(NativeMsg.GetStringBuffer(&(m_pItem->m_achUnderlying))); } }
+		public String m_strMaturity { get { return new String(NativeMsg.GetStringBuffer(&(m_pItem->m_achMaturity))); } }
 		public double m_fStrikePrice { get { return m_pItem->m_fStrikePrice; } set { m_pItem->m_fStrikePrice = value; } }
 		public sbyte m_chOpenClose { get { return m_pItem->m_chOpenClose; } set { m_pItem->m_chOpenClose = value; } }
 		public sbyte m_chPutCall { get { return m_pItem->m_chPutCall; } set { m_pItem->m_chPutCall = value; } }
 		public sbyte m_chCoverUncover { get { return m_pItem->m_chCoverUncover; } set { m_pItem->m_chCoverUncover = value; } }
-		public String m_strSpreadId { get { return new String(Module1.get_char_string(&(m_pItem->m_achSpreadId))); } }
-		public String m_strCurrency { get { return new String(Module1.get_char_string(&(m_pItem->m_achCurrency))); } }
-		public String m_strSettCurrency { get { return new String(Module1.get_char_string(&(m_pItem->m_achSettCurrency))); } }
-		public String m_strFutSettDate { get { return new String(Module1.get_char_string(&(m_pItem->m_achFutSettDate))); } }
+		public String m_strSpreadId { get { return new String(NativeMsg.GetStringBuffer(&(m_pItem->m_achSpreadId))); } }
+		public String m_strCurrency { get { return new String(NativeMsg.GetStringBuffer(&(m_pItem->m_achCurrency))); } }
+		public String m_strSettCurrency { get { return new String(NativeMsg.GetStringBuffer(&(m_pItem->m_achSettCurrency))); } }
+		public String m_strFutSettDate { get { return new String(NativeMsg.GetStringBuffer(&(m_pItem->m_achFutSettDate))); } }
 		public double m_fSettCurrAmt { get { return m_pItem->m_fSettCurrAmt; } set { m_pItem->m_fSettCurrAmt = value; } }
 		/// <summary>
 		/// Returns true when no native record is attached, which is how callers detect the end of

@@ -43,10 +43,10 @@ namespace PelveDex
 			return item;
 		}
 
-		public unsafe String m_strStation { get { return new String(Module1.get_char_string(&(m_pMsg->m_achStation))); } }
-		public unsafe String m_strAcct { get { return new String(Module1.get_char_string(&(m_pMsg->m_achAcct))); } }
-		public unsafe String m_strSym { get { return new String(Module1.get_char_string(&(m_pMsg->m_achSym))); } }
-		public unsafe String m_strDate { get { return new String(Module1.get_char_string(&(m_pMsg->m_achDate))); } }
+		public unsafe String m_strStation { get { return new String(NativeMsg.GetStringBuffer(&(m_pMsg->m_achStation))); } }
+		public unsafe String m_strAcct { get { return new String(NativeMsg.GetStringBuffer(&(m_pMsg->m_achAcct))); } }
+		public unsafe String m_strSym { get { return new String(NativeMsg.GetStringBuffer(&(m_pMsg->m_achSym))); } }
+		public unsafe String m_strDate { get { return new String(NativeMsg.GetStringBuffer(&(m_pMsg->m_achDate))); } }
 		public sbyte m_chRqstType { get { return m_pMsg->m_chRqstType; } set { m_pMsg->m_chRqstType = value; } }
 		public int m_nRqstRecordId { get { return m_pMsg->m_nRqstRecordId; } set { m_pMsg->m_nRqstRecordId = value; } }
 		public int m_nRqstRecordCnt { get { return m_pMsg->m_nRqstRecordCnt; } set { m_pMsg->m_nRqstRecordCnt = value; } }

@@ -21,7 +21,7 @@ namespace PelveDex
                 {
                 // Each read builds a new String from the native buffer, so the value reflects the
                 // buffer at call time and repeated reads allocate again.
-                return new String(Module1.CStringToPointer(&m_pMsg->m_szStation));
+                return new String(NativeMsg.GetStringBuffer(&m_pMsg->m_szStation));
                 }
             }
 
@@ -29,7 +29,7 @@ namespace PelveDex
             {
             get
                 {
-                return new String(Module1.CStringToPointer(&m_pMsg->m_szAcct));
+                return new String(NativeMsg.GetStringBuffer(&m_pMsg->m_szAcct));
                 }
             }
 
@@ -37,7 +37,7 @@ namespace PelveDex
             {
             get
                 {
-                return new String(Module1.CStringToPointer(&m_pMsg->m_szSym));
+                return new String(NativeMsg.GetStringBuffer(&m_pMsg->m_szSym));
                 }
             }
 
@@ -45,7 +45,7 @@ namespace PelveDex
             {
             get
                 {
-                return new String(Module1.CStringToPointer(&m_pMsg->m_szDate));
+                return new String(NativeMsg.GetStringBuffer(&m_pMsg->m_szDate));
                 }
             }
 
