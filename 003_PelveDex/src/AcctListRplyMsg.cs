@@ -32,7 +32,7 @@ namespace PelveDex
         unsafe public AcctGroupIdItem GetFirstAcct()
         {
             AcctGroupIdItem pItem = new AcctGroupIdItem();
-            pItem.m_pItem = Module1.getFirstAcctGroupIdItem(m_pMsg);
+            pItem.m_pItem = NativeMsg.FirstAcctGroupIdItem(m_pMsg);
             return pItem;
         }
 
@@ -42,7 +42,7 @@ namespace PelveDex
         unsafe public AcctGroupIdItem GetNextAcct()
         {
             AcctGroupIdItem pItem = new AcctGroupIdItem();
-            pItem.m_pItem = Module1.getNextAcctGroupIdItem(m_pMsg);
+            pItem.m_pItem = NativeMsg.NextAcctGroupIdItem(m_pMsg);
             return pItem;
         }
 

@@ -30,7 +30,7 @@ namespace PelveDex
         unsafe public AcctItem GetFirstAcct()
         {
             AcctItem pItem = new AcctItem();
-            pItem.m_pItem = Module1.getFirstAcctItem(m_pMsg);
+            pItem.m_pItem = NativeMsg.FirstAcctItem(m_pMsg);
             return pItem;
         }
 
@@ -40,7 +40,7 @@ namespace PelveDex
         unsafe public AcctItem GetNextAcct()
         {
             AcctItem pItem = new AcctItem();
-            pItem.m_pItem = Module1.getNextAcctItem(m_pMsg);
+            pItem.m_pItem = NativeMsg.NextAcctItem(m_pMsg);
             return pItem;
         }
 

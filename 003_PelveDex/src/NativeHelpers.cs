@@ -5,9 +5,9 @@ using IntStimath;
 namespace PelveDex
 {
     /// <summary>
-    /// The native half's helpers. The wrappers call them under several names (ElledorMessage,
-    /// Module1, NativeMsg, the records' own walks); every name leads here: one allocator, one
-    /// string reader and one list walk.
+    /// The native half's helpers. The wrappers call them through NativeMsg, ElledorMessage and
+    /// the records' own walks; every name leads here: one allocator, one string reader and one
+    /// list walk.
     /// </summary>
     public static unsafe class NativeMsg
     {
@@ -70,6 +70,12 @@ namespace PelveDex
         public static CRoutingItem* NextRoutingItem(CRoutingRplyMsg* p) { return (CRoutingItem*)NativeList.Next(&p->m_RoutingItems); }
         public static CStationItem* FirstStationItem(CStationListRplyMsg* p) { return (CStationItem*)NativeList.First(&p->m_StationItems); }
         public static CStationItem* NextStationItem(CStationListRplyMsg* p) { return (CStationItem*)NativeList.Next(&p->m_StationItems); }
+        public static CAcctGroupIdItem* FirstAcctGroupIdItem(CAcctListRplyMsg* p) { return (CAcctGroupIdItem*)NativeList.First(&p->m_AcctGroupIdItems); }
+        public static CAcctGroupIdItem* NextAcctGroupIdItem(CAcctListRplyMsg* p) { return (CAcctGroupIdItem*)NativeList.Next(&p->m_AcctGroupIdItems); }
+        public static CAcctItem* FirstAcctItem(CAcctRplyMsg* p) { return (CAcctItem*)NativeList.First(&p->m_AcctItems); }
+        public static CAcctItem* NextAcctItem(CAcctRplyMsg* p) { return (CAcctItem*)NativeList.Next(&p->m_AcctItems); }
+        public static CTradeUpdateItem* FirstTradeUpdateItem(CTradeListRplyMsg* p) { return (CTradeUpdateItem*)NativeList.First(&p->m_TradeUpdateItems); }
+        public static CTradeUpdateItem* NextTradeUpdateItem(CTradeListRplyMsg* p) { return (CTradeUpdateItem*)NativeList.Next(&p->m_TradeUpdateItems); }
     }
 
     /// <summary>
@@ -106,19 +112,6 @@ namespace PelveDex
             l->m_nCount++;
             return pNode->data;
         }
-    }
-
-    /// <summary>
-    /// The names the account, trade-list and station-update wrappers call.
-    /// </summary>
-    public static unsafe class Module1
-    {
-        public static CAcctGroupIdItem* getFirstAcctGroupIdItem(CAcctListRplyMsg* p) { return (CAcctGroupIdItem*)NativeList.First(&p->m_AcctGroupIdItems); }
-        public static CAcctGroupIdItem* getNextAcctGroupIdItem(CAcctListRplyMsg* p) { return (CAcctGroupIdItem*)NativeList.Next(&p->m_AcctGroupIdItems); }
-        public static CAcctItem* getFirstAcctItem(CAcctRplyMsg* p) { return (CAcctItem*)NativeList.First(&p->m_AcctItems); }
-        public static CAcctItem* getNextAcctItem(CAcctRplyMsg* p) { return (CAcctItem*)NativeList.Next(&p->m_AcctItems); }
-        public static CTradeUpdateItem* get_first_trade_item(CTradeListRplyMsg* p) { return (CTradeUpdateItem*)NativeList.First(&p->m_TradeUpdateItems); }
-        public static CTradeUpdateItem* get_next_trade_item(CTradeListRplyMsg* p) { return (CTradeUpdateItem*)NativeList.Next(&p->m_TradeUpdateItems); }
     }
 
     /// <summary>

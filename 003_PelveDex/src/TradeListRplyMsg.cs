@@ -27,7 +27,7 @@ namespace PelveDex
 		{
 			TradeUpdateItem	item = new TradeUpdateItem();
 
-			item.m_pItem = Module1.get_first_trade_item(m_pMsg);
+			item.m_pItem = NativeMsg.FirstTradeUpdateItem(m_pMsg);
 			return item;
 		}
 
@@ -39,7 +39,7 @@ namespace PelveDex
 		{
 			TradeUpdateItem	item = new TradeUpdateItem();
 
-			item.m_pItem = Module1.get_next_trade_item(m_pMsg);
+			item.m_pItem = NativeMsg.NextTradeUpdateItem(m_pMsg);
 			return item;
 		}
 
