@@ -95,8 +95,8 @@ namespace PelveDex
         public unsafe AcctUpdateMsg(ref BaseMsg msg) : base(MsgTypes.typeAcctUpdateMsg) { m_pMsg = TakeMsg<CAcctMaintRqstMsg>(msg); }
         public unsafe override void Detach() { base.Detach(); m_pMsg = (CAcctMaintRqstMsg*)base.m_pMsg; }
 
-        protected override unsafe void OnEncoding() { Kept.ToRecord(m_listMarginTier, &m_pMsg->m_MarginTiers); }
-        protected override unsafe void OnDecoded() { m_listMarginTier = Kept.MarginTiers(&m_pMsg->m_MarginTiers); }
+        protected override unsafe void OnEncoding() { ManagedLists.ToRecord(m_listMarginTier, &m_pMsg->m_MarginTiers); }
+        protected override unsafe void OnDecoded() { m_listMarginTier = ManagedLists.MarginTiers(&m_pMsg->m_MarginTiers); }
     }
 
     public partial class LoginMsg
@@ -211,9 +211,9 @@ namespace PelveDex
         {
             for (int i = 0; i < 2; i++)
                 m_pMsg->m_QuoteEntitlements[i] = _quoteEntitlements != null && i < _quoteEntitlements.Length ? _quoteEntitlements[i] : 0;
-            Kept.ToRecord(m_listAcct, &m_pMsg->m_AcctNames);
-            Kept.ToRecord(m_listStation, &m_pMsg->m_StationNames);
-            Kept.ToRecord(m_listComm, &m_pMsg->m_CommNames);
+            ManagedLists.ToRecord(m_listAcct, &m_pMsg->m_AcctNames);
+            ManagedLists.ToRecord(m_listStation, &m_pMsg->m_StationNames);
+            ManagedLists.ToRecord(m_listComm, &m_pMsg->m_CommNames);
             // the routing items may point into the record's own list: copied before it is freed,
             // and m_listRouting then points at the copies
             CItemList routing = default(CItemList);
@@ -221,16 +221,16 @@ namespace PelveDex
                 *(CRoutingItem*)NativeList.Add(&routing, sizeof(CRoutingItem)) = *ri.m_pItem;
             WireCodec.FreeList(&m_pMsg->m_RoutingItems, typeof(CRoutingItem));
             m_pMsg->m_RoutingItems = routing;
-            m_listRouting = Kept.Routing(&m_pMsg->m_RoutingItems);
+            m_listRouting = ManagedLists.Routing(&m_pMsg->m_RoutingItems);
         }
 
         protected override unsafe void OnDecoded()
         {
             _quoteEntitlements = new int[] { m_pMsg->m_QuoteEntitlements[0], m_pMsg->m_QuoteEntitlements[1] };
-            m_listAcct = Kept.Names(&m_pMsg->m_AcctNames);
-            m_listStation = Kept.Names(&m_pMsg->m_StationNames);
-            m_listComm = Kept.Names(&m_pMsg->m_CommNames);
-            m_listRouting = Kept.Routing(&m_pMsg->m_RoutingItems);
+            m_listAcct = ManagedLists.Names(&m_pMsg->m_AcctNames);
+            m_listStation = ManagedLists.Names(&m_pMsg->m_StationNames);
+            m_listComm = ManagedLists.Names(&m_pMsg->m_CommNames);
+            m_listRouting = ManagedLists.Routing(&m_pMsg->m_RoutingItems);
         }
     }
 
@@ -286,15 +286,15 @@ namespace PelveDex
     {
         public unsafe MarginTierRplyMsg() : base(MsgTypes.typeMarginTierRplyMsg) { m_pMsg = NewMsg<CMarginTierRplyMsg>(MsgTypes.typeMarginTierRplyMsg); }
         public unsafe MarginTierRplyMsg(ref BaseMsg msg) : base(MsgTypes.typeMarginTierRplyMsg) { m_pMsg = TakeMsg<CMarginTierRplyMsg>(msg); }
-        protected override unsafe void OnEncoding() { Kept.ToRecord(m_listMarginTier, &m_pMsg->m_MarginTiers); }
-        protected override unsafe void OnDecoded() { m_listMarginTier = Kept.MarginTiers(&m_pMsg->m_MarginTiers); }
+        protected override unsafe void OnEncoding() { ManagedLists.ToRecord(m_listMarginTier, &m_pMsg->m_MarginTiers); }
+        protected override unsafe void OnDecoded() { m_listMarginTier = ManagedLists.MarginTiers(&m_pMsg->m_MarginTiers); }
     }
 
     /// <summary>
     /// What the wrappers keep outside their records (margin tiers, names, routing items), to and
     /// from the records' lists.
     /// </summary>
-    static unsafe class Kept
+    static unsafe class ManagedLists
     {
         public static void ToRecord(List<MarginTierItem> list, CItemList* pList)
         {
