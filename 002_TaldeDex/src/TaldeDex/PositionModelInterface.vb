@@ -268,10 +268,10 @@ Public Class PositionData
             objItem.objData = objData
             Dim objItem2 As PositionItem
             If Not Lookup(cPositionTopicsForUpdate, CStr(objItem.nTopicID), objItem2) Then
-                ' The queue is shared with the server that drains it, so adds happen under mutex2.
-                mutex2.WaitOne()
+                ' The queue is shared with the server that drains it, so adds happen under mutexPositionTopics.
+                mutexPositionTopics.WaitOne()
                 cPositionTopicsForUpdate.Add(objItem, CStr(objItem.nTopicID))
-                mutex2.ReleaseMutex()
+                mutexPositionTopics.ReleaseMutex()
             End If
 
             ' The server is signalled on every update, even when the topic was already queued.
@@ -284,9 +284,9 @@ Public Class PositionData
     ''' </summary>
     Public Sub RefreshAllData()
         For Each objItem As PositionItem In cPositionItems
-            mutex2.WaitOne()
+            mutexPositionTopics.WaitOne()
             SetAt(cPositionTopicsForUpdate, CStr(objItem.nTopicID), objItem)
-            mutex2.ReleaseMutex()
+            mutexPositionTopics.ReleaseMutex()
         Next objItem
         PositionServer.OnELLEDORPositionUpdate()
     End Sub

@@ -150,9 +150,9 @@ Public Class PositionServerClass : Implements Microsoft.Office.Interop.Excel.IRt
     End Function
 
     Public Function RefreshData(ByRef TopicCount As Integer) As System.Array Implements Microsoft.Office.Interop.Excel.IRtdServer.RefreshData
-        ' mutex2 guards cPositionTopicsForUpdate against being filled while it is copied and
+        ' mutexPositionTopics guards cPositionTopicsForUpdate against being filled while it is copied and
         ' replaced here.
-        mutex2.WaitOne()
+        mutexPositionTopics.WaitOne()
 
 
         ' Row 0 holds topic IDs and row 1 values, one column per topic: three pending topics give
@@ -172,7 +172,7 @@ Public Class PositionServerClass : Implements Microsoft.Office.Interop.Excel.IRt
         ' A fresh collection means the next refresh sends only topics changed after this one.
         cPositionTopicsForUpdate = Nothing
         cPositionTopicsForUpdate = New Collection
-        mutex2.ReleaseMutex()
+        mutexPositionTopics.ReleaseMutex()
         Return arr
     End Function
 

@@ -318,10 +318,10 @@ Public Class QuoteData
 
             'add topic id to the list of topics to be updated on excel's next call to RtdUpdate
             If Not Lookup(cQuoteTopicsForUpdate, CStr(v.nTopicID), q) Then
-                ' The shared update list is changed only while mutex1 is held.
-                mutex1.WaitOne()
+                ' The shared update list is changed only while mutexQuoteTopics is held.
+                mutexQuoteTopics.WaitOne()
                 cQuoteTopicsForUpdate.Add(v, v.nTopicID)
-                mutex1.ReleaseMutex()
+                mutexQuoteTopics.ReleaseMutex()
             End If
 
             ' trigger an RtdUpdate from Excel

@@ -293,14 +293,14 @@ Public Class QuoteServerClass
     End Function
 
     ''' <summary>
-    ''' Holds mutex1 while reading and swapping the pending collection, so no update is lost between
+    ''' Holds mutexQuoteTopics while reading and swapping the pending collection, so no update is lost between
     ''' the copy and the reset.
     ''' </summary>
     Public Function RefreshData(ByRef TopicCount As Integer) As System.Array Implements Microsoft.Office.Interop.Excel.IRtdServer.RefreshData
         Dim nIndex As Integer
         Dim objQuoteItem As QuoteItem
 
-        RtdGlobal.mutex1.WaitOne()
+        RtdGlobal.mutexQuoteTopics.WaitOne()
 
         ' 2 x N array: row 0 holds topic IDs, row 1 holds values. With 3 pending topics it is (1,
         ' 2). With none, the upper bound is -1 and TopicCount is 0.
@@ -317,7 +317,7 @@ Public Class QuoteServerClass
         ' A fresh, empty collection starts the next batch.
         RtdGlobal.cQuoteTopicsForUpdate = New Collection
 
-        RtdGlobal.mutex1.ReleaseMutex()
+        RtdGlobal.mutexQuoteTopics.ReleaseMutex()
 
         Return aSaREFDATA
     End Function

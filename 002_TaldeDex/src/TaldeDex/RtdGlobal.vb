@@ -99,8 +99,8 @@ Module RtdGlobal
     Public bErrorNotified As Boolean = False
 
     'Mutex used for when accessing the collections 
-    Public mutex1 As New Mutex
-    Public mutex2 As New Mutex
+    Public mutexQuoteTopics As New Mutex
+    Public mutexPositionTopics As New Mutex
 
 
     'Variable used to throttle the number of updates to excel
