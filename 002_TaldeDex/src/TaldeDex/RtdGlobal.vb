@@ -747,8 +747,8 @@ Module RtdGlobal
     Function FormatSymAndExch(ByRef strSym As String, ByRef strExch As String)
         'Function will uppercase the symbol and exchange
         Dim i As Integer
-        Dim ELLEDOR As String
-        Dim Symbol As String
+        Dim strChar As String
+        Dim strUpperChar As String
         Dim bValidSym As Boolean
         Dim iLen As Integer
 
@@ -756,12 +756,12 @@ Module RtdGlobal
         bValidSym = True
 
         For i = 0 To iLen - 1
-            ELLEDOR = strSym.Chars(i)
-            Symbol = UCase(strSym.Chars(i))
+            strChar = strSym.Chars(i)
+            strUpperChar = UCase(strSym.Chars(i))
             ' A character counts against uppercasing when uppercasing leaves it unchanged and it
             ' is not a digit, "." or "/". So "abc" becomes "ABC", while "AbC" and "$abc" are left
             ' as typed.
-            If Not Char.IsDigit(strSym.Chars(i)) And ELLEDOR = Symbol And Not ELLEDOR = "." And Not ELLEDOR = "/" Then
+            If Not Char.IsDigit(strSym.Chars(i)) And strChar = strUpperChar And Not strChar = "." And Not strChar = "/" Then
                 bValidSym = False
                 Exit For
             End If
