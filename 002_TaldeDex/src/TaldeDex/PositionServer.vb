@@ -19,7 +19,7 @@ Public Class PositionServerClass : Implements Microsoft.Office.Interop.Excel.IRt
         Dim strSym As String = Strings(0)
         Dim strInstrument As String = Strings(1)
         Dim strAccount As String = UCase(Strings(2))
-        Dim nonparms As String = Strings(3)
+        Dim strType As String = Strings(3)
         Dim pos As PositionItem, strName As String
         Dim oData As PositionData
         'Fire up application only when required
@@ -33,9 +33,9 @@ Public Class PositionServerClass : Implements Microsoft.Office.Interop.Excel.IRt
         End If
 
         strName = strSym & "_" & strInstrument
-        Dim cGrid As Collection
-        ' cPositionMap is keyed by "sym_inst"; each grid inside it is keyed by account.
-        If (Lookup(cPositionMap, strName, cGrid) = False) Then
+        Dim cAcctPositions As Collection
+        ' cPositionMap is keyed by "sym_inst"; each collection inside it is keyed by account.
+        If (Lookup(cPositionMap, strName, cAcctPositions) = False) Then
             Dim oPosInfo As SterlingLib.structELLEDORPositionUpdate
             oPosInfo = ELLEDORPosition.GetPositionInfoStruct(strSym, strInstrument, strAccount)
             ' If no position exists yet, the record is filled with the requested symbol and
@@ -47,16 +47,16 @@ Public Class PositionServerClass : Implements Microsoft.Office.Interop.Excel.IRt
                 SetAt(cLoadedPositions, sKey, sKey)
             End If
 
-            cGrid = New Collection
+            cAcctPositions = New Collection
             oData = New PositionData
             oData.OnPositionUpdate(oPosInfo)
-            cGrid.Add(oData, strAccount)
-            cPositionMap.Add(cGrid, strName)
-            pos = New PositionItem(strSym, strInstrument, strAccount, nonparms, TopicID)
-            oData.cPositionItems.Add(pos, nonparms)
+            cAcctPositions.Add(oData, strAccount)
+            cPositionMap.Add(cAcctPositions, strName)
+            pos = New PositionItem(strSym, strInstrument, strAccount, strType, TopicID)
+            oData.cPositionItems.Add(pos, strType)
             cPositionItems.Add(pos, CStr(TopicID))
             'we have a new security subscription so request level 1 or level 2 quote as needed
-            If Me.IsQuoteRequired(nonparms, strSym, strInstrument) Then
+            If Me.IsQuoteRequired(strType, strSym, strInstrument) Then
                 ' Instrument "O" registers quotes under "O"; every other instrument uses "*".
                 Dim sInst As String = "*"
                 If (strInstrument = "O") Then
@@ -78,7 +78,7 @@ Public Class PositionServerClass : Implements Microsoft.Office.Interop.Excel.IRt
 
         Else
             Dim oAcctPos As PositionData
-            If (Lookup(cGrid, strAccount, oAcctPos) = False) Then
+            If (Lookup(cAcctPositions, strAccount, oAcctPos) = False) Then
                 Dim oPosInfo As SterlingLib.structELLEDORPositionUpdate
                 oPosInfo = ELLEDORPosition.GetPositionInfoStruct(strSym, strInstrument, strAccount)
                 If oPosInfo.bstrAcct = Nothing Or oPosInfo.bstrSym = Nothing Then
@@ -89,12 +89,12 @@ Public Class PositionServerClass : Implements Microsoft.Office.Interop.Excel.IRt
                 End If
 
                 oAcctPos = New PositionData
-                cGrid.Add(oAcctPos, strAccount)
+                cAcctPositions.Add(oAcctPos, strAccount)
                 oAcctPos.OnPositionUpdate(oPosInfo)
-                pos = New PositionItem(strSym, strInstrument, strAccount, nonparms, TopicID)
-                oAcctPos.cPositionItems.Add(pos, nonparms)
+                pos = New PositionItem(strSym, strInstrument, strAccount, strType, TopicID)
+                oAcctPos.cPositionItems.Add(pos, strType)
                 cPositionItems.Add(pos, CStr(TopicID))
-                If Me.IsQuoteRequired(nonparms, strSym, strInstrument) Then
+                If Me.IsQuoteRequired(strType, strSym, strInstrument) Then
                     Dim sInst As String = "*"
                     If (strInstrument = "O") Then
                         sInst = "O"
@@ -107,11 +107,11 @@ Public Class PositionServerClass : Implements Microsoft.Office.Interop.Excel.IRt
             Else
                 ' The same field for the same symbol, instrument and account reuses the existing
                 ' item and returns its current value.
-                If (Lookup(oAcctPos.cPositionItems, nonparms, pos) = False) Then
-                    pos = New PositionItem(strSym, strInstrument, strAccount, nonparms, TopicID)
-                    oAcctPos.cPositionItems.Add(pos, nonparms)
+                If (Lookup(oAcctPos.cPositionItems, strType, pos) = False) Then
+                    pos = New PositionItem(strSym, strInstrument, strAccount, strType, TopicID)
+                    oAcctPos.cPositionItems.Add(pos, strType)
                     cPositionItems.Add(pos, CStr(TopicID))
-                    If Me.IsQuoteRequired(nonparms, strSym, strInstrument) Then
+                    If Me.IsQuoteRequired(strType, strSym, strInstrument) Then
                         Dim sInst As String = "*"
                         If (strInstrument = "O") Then
                             sInst = "O"
@@ -132,7 +132,7 @@ Public Class PositionServerClass : Implements Microsoft.Office.Interop.Excel.IRt
         Dim cAcctPositions As Collection
         Dim oAcctPos As PositionData
         ' Collection.Item throws if the TopicID is unknown. Only the item is removed; the
-        ' account's PositionData, the grid and any quote registration stay in place.
+        ' account's PositionData, its symbol's collection and any quote registration stay in place.
         pos = cPositionItems.Item(CStr(TopicID))
         Dim strSym As String = pos.strSymbol
         Dim strInst As String = pos.strInst
