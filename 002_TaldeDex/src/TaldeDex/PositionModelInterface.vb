@@ -187,29 +187,29 @@ Public Class PositionData
     ''' price stands in.
     ''' </summary>
     Public Function GetBidPrice(ByVal strSymbol As String) As Double
-        Dim QuoteEnum As QuoteData
+        Dim objQuote As QuoteData
         Dim strInstrument As String = "*"
         If Me.strInstrument = "O" Then
             strInstrument = "O"
         End If
 
-        If Not (Lookup(cQuotes, strSymbol & "." & strInstrument, QuoteEnum)) Then
+        If Not (Lookup(cQuotes, strSymbol & "." & strInstrument, objQuote)) Then
             Return fClosePrice
         End If
-        Return QuoteEnum.fBidPrice
+        Return objQuote.fBidPrice
     End Function
 
     Public Function GetAskPrice(ByVal strSymbol As String) As Double
-        Dim QuoteEnum As QuoteData
+        Dim objQuote As QuoteData
         Dim strInstrument As String = "*"
         If Me.strInstrument = "O" Then
             strInstrument = "O"
         End If
 
-        If Not (Lookup(cQuotes, strSymbol & "." & strInstrument, QuoteEnum)) Then
+        If Not (Lookup(cQuotes, strSymbol & "." & strInstrument, objQuote)) Then
             Return fClosePrice
         End If
-        Return QuoteEnum.fAskPrice
+        Return objQuote.fAskPrice
     End Function
 
     ''' <summary>
@@ -217,19 +217,19 @@ Public Class PositionData
     ''' first trade.
     ''' </summary>
     Public Function GetLastPrice(ByVal strSymbol As String) As Double
-        Dim QuoteEnum As QuoteData
+        Dim objQuote As QuoteData
         Dim strInstrument As String = "*"
         If Me.strInstrument = "O" Then
             strInstrument = "O"
         End If
 
-        If Not (Lookup(cQuotes, strSymbol & "." & strInstrument, QuoteEnum)) Then
+        If Not (Lookup(cQuotes, strSymbol & "." & strInstrument, objQuote)) Then
             Return fClosePrice
         Else
-            If QuoteEnum.fLastPrice = 0 Then
+            If objQuote.fLastPrice = 0 Then
                 Return fClosePrice
             Else
-                Return QuoteEnum.fLastPrice
+                Return objQuote.fLastPrice
             End If
         End If
     End Function
@@ -239,14 +239,14 @@ Public Class PositionData
     ''' </summary>
     Public Function GetClosePrice(ByVal strSymbol As String, ByVal fClosePrice As Double) As Double
         If fClosePrice = 0 Then
-            Dim QuoteEnum As QuoteData
+            Dim objQuote As QuoteData
             Dim strInstrument As String = "*"
             If Me.strInstrument = "O" Then
                 strInstrument = "O"
             End If
 
-            If Lookup(cQuotes, strSymbol & "." & strInstrument, QuoteEnum) Then
-                Return QuoteEnum.fClosePrice
+            If Lookup(cQuotes, strSymbol & "." & strInstrument, objQuote) Then
+                Return objQuote.fClosePrice
             Else
                 Return fClosePrice
             End If
@@ -817,60 +817,60 @@ Public Class PositionItem
     ''' as nSharesBot, always return Nothing.
     ''' </summary>
     Public Function FindData(ByVal strSymbol As String, ByVal strInst As String, ByVal strAccount As String, ByVal strType As String) As Object
-        Dim PositionDataEnum As Collection
-        Dim QDEnum As PositionData
+        Dim cAcctPositions As Collection
+        Dim objPosition As PositionData
 
-        If Lookup(cPositionMap, strSymbol & "_" & strInst, PositionDataEnum) Then
-            If Lookup(PositionDataEnum, strAccount, QDEnum) Then
+        If Lookup(cPositionMap, strSymbol & "_" & strInst, cAcctPositions) Then
+            If Lookup(cAcctPositions, strAccount, objPosition) Then
                 Select Case strType
                     Case "strSymbol"
-                        Return QDEnum.strSymbol
+                        Return objPosition.strSymbol
                     Case "strAcct"
-                        Return QDEnum.strAcct
+                        Return objPosition.strAcct
                     Case "fDollarsBot"
-                        Return QDEnum.fDollarsBot
+                        Return objPosition.fDollarsBot
                     Case "fDollarsSld"
-                        Return QDEnum.fDollarsSld
+                        Return objPosition.fDollarsSld
                     Case "fDollarsSldLong"
-                        Return QDEnum.fDollarsSldLong
+                        Return objPosition.fDollarsSldLong
                     Case "fDollarsSldShort"
-                        Return QDEnum.fDollarsSldShort
+                        Return objPosition.fDollarsSldShort
                     Case "fReal"
-                        Return QDEnum.fReal
+                        Return objPosition.fReal
                     Case "nOpeningPosition"
-                        Return QDEnum.nOpeningPosition
+                        Return objPosition.nOpeningPosition
                     Case "nQtyBot"
-                        Return QDEnum.nQtyBot
+                        Return objPosition.nQtyBot
                     Case "nQtySld"
-                        Return QDEnum.nQtySld
+                        Return objPosition.nQtySld
                     Case "nQtySldLong"
-                        Return QDEnum.nQtySldLong
+                        Return objPosition.nQtySldLong
                     Case "nQtySldShort"
-                        Return QDEnum.nQtySldShort
+                        Return objPosition.nQtySldShort
                     Case "nSharesSldLong"
-                        Return QDEnum.nSharesSldLong
+                        Return objPosition.nSharesSldLong
                     Case "nSharesSldShort"
-                        Return QDEnum.nSharesSldShort
+                        Return objPosition.nSharesSldShort
                     Case "nPos"
-                        Return QDEnum.nPos
+                        Return objPosition.nPos
                     Case "nTrds"
-                        Return QDEnum.nTrds
+                        Return objPosition.nTrds
                     Case "fUnreal"
-                        Return QDEnum.fUnreal
+                        Return objPosition.fUnreal
                     Case "fDollarsTotalPL"
-                        Return QDEnum.fDollarsTotalPL
+                        Return objPosition.fDollarsTotalPL
                     Case "fLastPrice"
-                        Return QDEnum.fLastPrice
+                        Return objPosition.fLastPrice
                     Case "fClosePrice"
-                        Return QDEnum.fClosePrice
+                        Return objPosition.fClosePrice
                     Case "fChange"
-                        Return QDEnum.fChange
+                        Return objPosition.fChange
                     Case "fPosAvgPrc"
-                        Return QDEnum.fPosAvgPrc
+                        Return objPosition.fPosAvgPrc
                     Case "fOPP"
-                        Return QDEnum.fOPP
+                        Return objPosition.fOPP
                     Case "fCurNetLiq"
-                        Return QDEnum.fCurNetLiq
+                        Return objPosition.fCurNetLiq
                 End Select
 
             End If
