@@ -304,13 +304,13 @@ Public Class QuoteServerClass
 
         ' 2 x N array: row 0 holds topic IDs, row 1 holds values. With 3 pending topics it is (1,
         ' 2). With none, the upper bound is -1 and TopicCount is 0.
-        Dim aSaREFDATA(1, RtdGlobal.cQuoteTopicsForUpdate.Count - 1) As Object
+        Dim aRefreshData(1, RtdGlobal.cQuoteTopicsForUpdate.Count - 1) As Object
 
         ' Collection is 1-based, so column nIndex - 1 matches item nIndex.
         For nIndex = 1 To RtdGlobal.cQuoteTopicsForUpdate.Count
             objQuoteItem = CType(RtdGlobal.cQuoteTopicsForUpdate.Item(nIndex), QuoteItem)
-            aSaREFDATA(0, nIndex - 1) = objQuoteItem.nTopicID
-            aSaREFDATA(1, nIndex - 1) = objQuoteItem.objData
+            aRefreshData(0, nIndex - 1) = objQuoteItem.nTopicID
+            aRefreshData(1, nIndex - 1) = objQuoteItem.objData
         Next
         TopicCount = RtdGlobal.cQuoteTopicsForUpdate.Count
         RtdGlobal.cQuoteTopicsForUpdate = Nothing
@@ -319,7 +319,7 @@ Public Class QuoteServerClass
 
         RtdGlobal.mutexQuoteTopics.ReleaseMutex()
 
-        Return aSaREFDATA
+        Return aRefreshData
     End Function
 
     ''' <summary>
