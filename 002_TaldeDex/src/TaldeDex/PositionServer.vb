@@ -28,7 +28,7 @@ Public Class PositionServerClass : Implements Microsoft.Office.Interop.Excel.IRt
             ELLEDORPosition = New SterlingLib.ELLEDORPositionClass
             ELLEDORQuote = New SterlingLib.ELLEDORQuoteClass
             bRTDEnabled = True
-            ELLEDORApp.SetModeXML(-1)
+            ELLEDORApp.SetModeXML(True)
             ExcelHandle.OnAutoEnable()
         End If
 

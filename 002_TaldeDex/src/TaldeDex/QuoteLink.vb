@@ -48,8 +48,8 @@ Public Class QuoteLink
         RangePoint = CType(ExcelHandle.ExcelApp, Excel.Application).Selection
         ' ReferenceStyle 1 gives A1 style with absolute parts, e.g. a selection of A1:A10 shows as
         ' "$A$1:$A$10".
-        textboxQuoteLinkCellRange.Text = RangePoint.Address(, , 1)
-        textboxQuoteLinkPasteCell.Text = CType(ExcelHandle.ExcelApp, Excel.Application).ActiveCell.Address(, , 1)
+        textboxQuoteLinkCellRange.Text = RangePoint.Address(, , Excel.XlReferenceStyle.xlA1)
+        textboxQuoteLinkPasteCell.Text = CType(ExcelHandle.ExcelApp, Excel.Application).ActiveCell.Address(, , Excel.XlReferenceStyle.xlA1)
 
     End Sub
 
