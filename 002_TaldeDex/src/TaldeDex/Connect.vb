@@ -140,7 +140,7 @@ Public Class Connect
 
         ExcelHandle = New ExcelHandleClass(application)
 
-        Dim strTitle As Object
+        Dim strTitle As String
         strTitle = "RTD Link"
         ' The caption stays "RTD Link" when the name returned matches it. Otherwise "RTD" is
         ' appended, and then all spaces are removed. For example, "RTD Link" becomes "RTDLink",

@@ -45,11 +45,11 @@ Public Class QuoteLink
         End If
 
         Dim RangePoint As Excel.Range
-        RangePoint = CType(ExcelHandle.ExcelApp, Excel.Application).Selection
+        RangePoint = ExcelHandle.ExcelApp.Selection
         ' ReferenceStyle 1 gives A1 style with absolute parts, e.g. a selection of A1:A10 shows as
         ' "$A$1:$A$10".
         textboxQuoteLinkCellRange.Text = RangePoint.Address(, , Excel.XlReferenceStyle.xlA1)
-        textboxQuoteLinkPasteCell.Text = CType(ExcelHandle.ExcelApp, Excel.Application).ActiveCell.Address(, , Excel.XlReferenceStyle.xlA1)
+        textboxQuoteLinkPasteCell.Text = ExcelHandle.ExcelApp.ActiveCell.Address(, , Excel.XlReferenceStyle.xlA1)
 
     End Sub
 
@@ -85,7 +85,7 @@ Public Class QuoteLink
         ' Range throws on an address it cannot parse. Both checks run before any saved setting
         ' changes, so bad input leaves the previous choices intact.
         Try
-            RangeCheck = CType(ExcelHandle.Worksheet, Excel._Worksheet).Range(textboxQuoteLinkCellRange.Text)
+            RangeCheck = ExcelHandle.Worksheet.Range(textboxQuoteLinkCellRange.Text)
         Catch
             MsgBox("The cell range you have entered for the location" & vbCrLf & _
             "of the symbol information is invalid.", MsgBoxStyle.Exclamation)
@@ -93,7 +93,7 @@ Public Class QuoteLink
         End Try
 
         Try
-            RangeCheck = CType(ExcelHandle.Worksheet, Excel._Worksheet).Range(textboxQuoteLinkPasteCell.Text)
+            RangeCheck = ExcelHandle.Worksheet.Range(textboxQuoteLinkPasteCell.Text)
         Catch
             MsgBox("The cell you have entered for the insertion point" & vbCrLf & _
             "of the quote data is invalid.", MsgBoxStyle.Exclamation)
