@@ -34,7 +34,6 @@ Namespace TaldeDex
         CellRange = RtdGlobal.ExcelHandle.ExcelApp.Selection
         textboxPositionLinkCellRange.Text = CellRange.Address(ReferenceStyle:=Microsoft.Office.Interop.Excel.XlReferenceStyle.xlA1)
 
-        CellRange = RtdGlobal.ExcelHandle.ExcelApp.Selection
         textboxPositionLinkPasteCell.Text = RtdGlobal.ExcelHandle.ExcelApp.ActiveCell.Address(ReferenceStyle:=Microsoft.Office.Interop.Excel.XlReferenceStyle.xlA1)
 
         If RtdGlobal.bPositionLinkHeaders = True Then

@@ -157,8 +157,7 @@ Module RtdGlobal
     ''' </summary>
     Private Function App_Path() As String
         'Get the application path for the add-ins.
-        Dim appPath As String = System.AppDomain.CurrentDomain.BaseDirectory
-        Return appPath
+        Return System.AppDomain.CurrentDomain.BaseDirectory
     End Function
     ''' <summary>
     ''' The return value is never set, so callers cannot use it to detect a failed write.
